@@ -1,0 +1,6 @@
+Namespace Data
+Partial Class SrrGridDataSet
+
+End Class
+
+End Namespace

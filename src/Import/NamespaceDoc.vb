@@ -1,0 +1,6 @@
+Namespace Import
+''' <exclude/>
+Public Class NamespaceDoc
+End Class
+
+End Namespace
