@@ -325,15 +325,15 @@ Public Class RatesEngine
                 ' is 40 minutes.
                 causeMap.Id = existingCauseMap.Id
                 causeMap.Update(conn)
-                com = New Data.SqlClient.SqlCommand("delete from CauseMap where CauseMapSetId = @CauseMapSetId", conn)
+                com = New SqlClient.SqlCommand("delete from CauseMap where CauseMapSetId = @CauseMapSetId", conn)
                 com.Parameters.Add("@CauseMapSetId", SqlDbType.Int).Value = causeMap.Id
                 com.CommandTimeout = 2400
                 com.ExecuteNonQuery()
-                com = New Data.SqlClient.SqlCommand("delete from Cause where CauseMapSetId = @CauseMapSetId", conn)
+                com = New SqlClient.SqlCommand("delete from Cause where CauseMapSetId = @CauseMapSetId", conn)
                 com.Parameters.Add("@CauseMapSetId", SqlDbType.Int).Value = causeMap.Id
                 com.CommandTimeout = 2400
                 com.ExecuteNonQuery()
-                com = New Data.SqlClient.SqlCommand("delete from CauseMajor where CauseMapSetId = @CauseMapSetId", conn)
+                com = New SqlClient.SqlCommand("delete from CauseMajor where CauseMapSetId = @CauseMapSetId", conn)
                 com.Parameters.Add("@CauseMapSetId", SqlDbType.Int).Value = causeMap.Id
                 com.CommandTimeout = 2400
                 com.ExecuteNonQuery()

@@ -116,6 +116,13 @@ Public Class ImportColumn
     Return mLabel.Replace(":", " ")
   End Function
 
+  ''' <summary>
+  ''' Kinds of import column.
+  ''' </summary>
+  Public Enum ColumnType
+    ExposureHistory
+  End Enum
+
 End Class
 
 End Namespace

@@ -35,7 +35,7 @@ Public Class Age
 
     End Property
 
-    Public Property Description() As String
+    Public Property Description() As String Implements ICategory.Description
 
         Get
             Return mDescription

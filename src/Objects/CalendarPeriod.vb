@@ -55,7 +55,7 @@ Namespace Objects
         ''' <summary>Gets or sets the description for this CalendarPeriod.</summary>
         ''' <value>Description for this CalendarPeriod.</value>
         ''' <returns>Description for this CalendarPeriod.</returns>
-        Public Property Description() As String
+        Public Property Description() As String Implements ICategory.Description
             Get
                 Return mDescription
             End Get

@@ -57,7 +57,7 @@ Namespace Objects
             Load(reader)
         End Sub
 
-        Public Property Description() As String
+        Public Property Description() As String Implements ICategory.Description
             Get
                 Return mDescription
             End Get

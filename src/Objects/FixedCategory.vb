@@ -51,7 +51,7 @@ Public Class FixedCategory
 
     End Property
 
-    Public Property Description() As String
+    Public Property Description() As String Implements ICategory.Description
 
         Get
             Return mCategory

@@ -31,7 +31,7 @@ Namespace Objects
             End Set
         End Property
 
-        Public Property Description() As String
+        Public Property Description() As String Implements ICategory.Description
             Get
                 Return mDescription
             End Get

@@ -226,7 +226,7 @@ Namespace Objects
                                              ByVal Study As Study) As FailedValidations
             ' Besides reporting, this method changes the person. It clamps the DLO and drops
             ' failing outcomes and histories. It may cut histories and the DLO back to the
-            ' earliest outcome, and it sets the final risk begin date. A Rebuttal from an outcome
+            ' earliest outcome, and it sets the final risk begin date. A Termination from an outcome
             ' or history returns at once and leaves those steps undone.
             If SystemConnection Is Nothing Then Throw New ArgumentNullException("SystemConnection")
             If FixedStratifiers Is Nothing Then Throw New ArgumentNullException("FixedStratifiers")
@@ -448,7 +448,7 @@ Namespace Objects
             ' Process each outcome
             outcomes = New ArrayList
             ' An outcome with an Exclusion or Rejection is dropped, while Redemption and Warning
-            ' keep it. A Rebuttal returns at once, leaving mOutcomes and mHistories as they were.
+            ' keep it. A Termination returns at once, leaving mOutcomes and mHistories as they were.
             For Each outcome As Outcome In mOutcomes
 
                 ' Assume pass
@@ -477,7 +477,7 @@ Namespace Objects
                         Case ValidationAction.Redemption, ValidationAction.Warning
 
                             ' For rejection -
-                        Case ValidationAction.Rebuttal
+                        Case ValidationAction.Termination
                             Return failedValidations
 
                     End Select
@@ -547,7 +547,7 @@ Namespace Objects
                         Case ValidationAction.Redemption, ValidationAction.Warning
 
                             ' For rejection -
-                        Case ValidationAction.Rebuttal
+                        Case ValidationAction.Termination
                             Return failedValidations
 
                     End Select

@@ -24,7 +24,7 @@ Public Class Race
         End Set
     End Property
 
-    Public Property Description() As String
+    Public Property Description() As String Implements Ltas.Objects.ICategory.Description
         Get
             Return mDescription
         End Get

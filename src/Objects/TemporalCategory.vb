@@ -8,7 +8,7 @@ Namespace Objects
 Public Class TemporalCategory
   Implements ICategory
 
-  Public Sub New(ByVal reader As Data.SqlClient.SqlDataReader)
+  Public Sub New(ByVal reader As SqlClient.SqlDataReader)
     If reader Is Nothing Then
       Throw (New ArgumentNullException("reader"))
     End If
@@ -44,7 +44,7 @@ Public Class TemporalCategory
   End Property
   Private mStratifierId As Integer
 
-  Public Property Description() As String
+  Public Property Description() As String Implements ICategory.Description
     Get
       Return mDescription
     End Get
@@ -82,11 +82,11 @@ Public Class TemporalCategory
     Return mDescription
   End Function
 
-  Public Shared Function PrepareInsertCommand(ByVal connection As Data.SqlClient.SqlConnection) As Data.SqlClient.SqlCommand
+  Public Shared Function PrepareInsertCommand(ByVal connection As SqlClient.SqlConnection) As SqlClient.SqlCommand
     If connection Is Nothing Then
       Throw New ArgumentNullException("connection")
     End If
-    Dim command As Data.SqlClient.SqlCommand
+    Dim command As SqlClient.SqlCommand
     command = connection.CreateCommand()
     command.CommandText = "INSERT INTO TemporalCategory(StratifierID,CategoryID,Label,CategoryWeight,CategoryDate,CategoryText) VALUES(@StratifierId,@Id,@Description,@CategoryWeight,@CategoryDate,@CategoryText)"
     command.CommandType = CommandType.Text
@@ -99,7 +99,7 @@ Public Class TemporalCategory
     Return command
   End Function
 
-  Public Sub Insert(ByVal command As Data.SqlClient.SqlCommand)
+  Public Sub Insert(ByVal command As SqlClient.SqlCommand)
     If command Is Nothing Then
       Throw New ArgumentNullException("command")
     End If
@@ -122,7 +122,7 @@ Public Class TemporalCategory
     command.ExecuteNonQuery()
   End Sub
 
-  Public Sub Load(ByVal reader As Data.SqlClient.SqlDataReader)
+  Public Sub Load(ByVal reader As SqlClient.SqlDataReader)
     If reader Is Nothing Then
       Throw New ArgumentNullException("reader")
     End If

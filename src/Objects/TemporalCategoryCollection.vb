@@ -5,15 +5,15 @@ Namespace Objects
   Public Class TemporalCategoryCollection
     Inherits SortedList
 
-    Public Sub Load(ByVal connection As Data.SqlClient.SqlConnection)
+    Public Sub Load(ByVal connection As SqlClient.SqlConnection)
       If connection Is Nothing Then
         Throw New ArgumentNullException("connection")
       End If
-      Dim command As Data.SqlClient.SqlCommand
+      Dim command As SqlClient.SqlCommand
       command = connection.CreateCommand()
       command.CommandText = "SELECT StratifierID, CategoryID, Label, CategoryWeight, CategoryDate, CategoryText FROM TemporalCategory ORDER BY StratifierID, CategoryID"
       command.CommandType = CommandType.Text
-      Dim reader As Data.SqlClient.SqlDataReader
+      Dim reader As SqlClient.SqlDataReader
       reader = command.ExecuteReader()
       While reader.Read
         Dim category As New TemporalCategory(reader)
@@ -24,14 +24,14 @@ Namespace Objects
       command = Nothing
     End Sub
 
-    Public Sub Load(ByVal connection As Data.SqlClient.SqlConnection, ByVal stratifierId As Integer)
-      Dim command As Data.SqlClient.SqlCommand
+    Public Sub Load(ByVal connection As SqlClient.SqlConnection, ByVal stratifierId As Integer)
+      Dim command As SqlClient.SqlCommand
       command = connection.CreateCommand()
       command.CommandText = "SELECT StratifierID, CategoryID, Label, CategoryWeight, CategoryDate, CategoryText FROM TemporalCategory WHERE StratifierID = @StratifierId ORDER BY CategoryID"
       command.CommandType = CommandType.Text
       command.Parameters.Add("@StratifierId", SqlDbType.Int)
       command.Parameters("@StratifierId").Value = stratifierId
-      Dim reader As Data.SqlClient.SqlDataReader
+      Dim reader As SqlClient.SqlDataReader
       reader = command.ExecuteReader()
       Try
         While reader.Read

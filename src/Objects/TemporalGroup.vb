@@ -6,7 +6,7 @@ Namespace Objects
 ''' </summary>
 Public Class TemporalGroup
 
-  Public Sub New(ByVal reader As Data.SqlClient.SqlDataReader)
+  Public Sub New(ByVal reader As SqlClient.SqlDataReader)
     If reader Is Nothing Then
       Throw New ArgumentNullException("reader")
     End If
@@ -53,11 +53,11 @@ Public Class TemporalGroup
     Return CStr(mId)
   End Function
 
-  Public Shared Function PrepareInsertCommand(ByVal connection As Data.SqlClient.SqlConnection) As Data.SqlClient.SqlCommand
+  Public Shared Function PrepareInsertCommand(ByVal connection As SqlClient.SqlConnection) As SqlClient.SqlCommand
     If connection Is Nothing Then
       Throw New ArgumentNullException("connection")
     End If
-    Dim command As Data.SqlClient.SqlCommand
+    Dim command As SqlClient.SqlCommand
     command = connection.CreateCommand()
     command.CommandText = "INSERT INTO TemporalGroup(GroupID,StratifierID,CategoryID) VALUES(@Id,@StratifierId,@CategoryId)"
     command.CommandType = CommandType.Text
@@ -67,7 +67,7 @@ Public Class TemporalGroup
     Return command
   End Function
 
-  Public Sub Insert(ByVal command As Data.SqlClient.SqlCommand)
+  Public Sub Insert(ByVal command As SqlClient.SqlCommand)
     If command Is Nothing Then
       Throw New ArgumentNullException("command")
     End If
@@ -77,7 +77,7 @@ Public Class TemporalGroup
     command.ExecuteNonQuery()
   End Sub
 
-  Public Sub Load(ByVal reader As Data.SqlClient.SqlDataReader)
+  Public Sub Load(ByVal reader As SqlClient.SqlDataReader)
     If reader Is Nothing Then
       Throw New ArgumentNullException("reader")
     End If

@@ -71,7 +71,7 @@ Public Class BaseTestFixture
 
     ' Get a full path to a file or folder in /bin/Tests/...
     Protected Shared Function GetTestPath(ByVal test As String) As String
-        Dim subdir As String = "C:\LTAS.NET\Source\bin"
+        Dim subdir As String = Application.StartupPath
         ' Drops the last path segment and keeps the trailing separator: "C:\LTAS.NET\Source\bin"
         ' becomes "C:\LTAS.NET\Source\", so GetTestPath("Data\X") gives
         ' "C:\LTAS.NET\Source\Tests\Data\X".
@@ -81,7 +81,7 @@ Public Class BaseTestFixture
 
     ' Get the path of the default test database
     Protected Shared Function GetTestDatabasePath() As String
-        Dim subdir As String = "C:\LTAS.NET\Source\bin"
+        Dim subdir As String = Application.StartupPath
         subdir = subdir.Substring(0, subdir.LastIndexOf("\") + 1)
         Return subdir + "Tests\Data\TestStudy.ltas"
     End Function
