@@ -648,10 +648,10 @@ Public Class MainForm
             If DatabaseEngine.IsOnNetworkDrive(pathname) Then
                 result = MessageBox.Show("LTAS projects can not be opened from a network drive. Please copy the project to your local drive before opening.", _
                    "LTAS.NET", MessageBoxButtons.OKCancel)
-            ElseIf mRateSets.Contains(newDatabase.Name.ToLower) Then
+            ElseIf mRateSets.Contains(Path.GetFileNameWithoutExtension(pathname).ToLower) Then
                 result = MessageBox.Show("A rate set with the same database name exists. Please choose another name.", _
                    "LTAS.NET", MessageBoxButtons.OKCancel)
-            ElseIf mReserved.Contains(newDatabase.Name.ToLower) Then
+            ElseIf mReserved.Contains(Path.GetFileNameWithoutExtension(pathname).ToLower) Then
                 result = MessageBox.Show("The database name is reserved and can not be used. Please choose another name.", _
                    "LTAS.NET", MessageBoxButtons.OKCancel)
             Else
@@ -904,10 +904,8 @@ Public Class MainForm
         If result = DialogResult.OK Then
             Dim writer As TextWriter = New StreamWriter(New FileStream(mExportSettingsDialog.FileName, FileMode.Create))
             Dim xml As String = mStudy.ExportXml
-            ' Drops everything through the "?>" of the XML declaration plus the two characters
-            ' after it. If "?>" is missing, IndexOf returns -1 and the first three characters are
-            ' dropped.
-            writer.Write(xml.Substring(xml.IndexOf("?>") + 4))
+            ' Drops everything through the "?>" of the XML declaration and the line end after it.
+            writer.Write(xml.Substring(xml.IndexOf("?>") + 2).TrimStart())
             writer.Close()
             Cursor = Cursors.Default
         End If

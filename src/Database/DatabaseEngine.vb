@@ -228,7 +228,8 @@ Public Class DatabaseEngine
         ' File.Delete ignores a missing target but throws IOException when the target is still
         ' attached. CreateNewStudyDatabase and CreateNewRateDatabase catch that exception to drop
         ' the database and retry. File.Copy does not overwrite, so the delete must come first.
-        File.Delete(toDatabase)
+        ' Under Mono, File.Delete does not map "\" (MONO_IOMAP); "/" serves on Windows as well.
+        File.Delete(toDatabase.Replace("\", "/"))
         File.Copy(sourcePath, toDatabase)
         ' Normal clears any read-only attribute copied from the template so the server can write
         ' to the attached file.

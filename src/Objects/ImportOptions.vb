@@ -391,7 +391,8 @@ Namespace Objects
             ' folder of the executable's folder, with the backslash kept.
             root = root.Substring(0, root.LastIndexOf("\") + 1)
 
-            If File.StartsWith(root) Then
+            ' An empty root (no "\" in the startup path, as under Mono) leaves every name as given.
+            If root <> "" AndAlso File.StartsWith(root) Then
                 ' Mid is 1-based, so starting at Len(root) keeps the root's trailing backslash.
                 ' For example, with root "D:\Ltas\" (length 8) and File "D:\Ltas\data\p.txt", Mid
                 ' gives "\data\p.txt" and the stored value is ".\data\p.txt".

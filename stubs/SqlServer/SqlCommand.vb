@@ -133,8 +133,7 @@ Namespace Global.System.Data.SqlClient
         ''' of the translated statement with its parameters bound and other databases attached.
         ''' </summary>
         Private Function Prepare() As SqliteCommand
-            If mConnection Is Nothing Then Throw New InvalidOperationException("The command has no connection.")
-            Dim connection As SqliteConnection = mConnection.Inner
+            If mConnection Is Nothing OrElse mConnection.State <> ConnectionState.Open Then Throw New InvalidOperationException("The command requires an open connection.")
             If mTranslated Is Nothing OrElse mTranslated <> mCommandText Then
                 If SqlInstance.Execute(mConnection, mCommandText, mParameters) Then Return Nothing
                 mTranslation = SqlInstance.Translate(mCommandText, mConnection.Database)

@@ -45,7 +45,7 @@ Namespace Global.System.Data.SqlClient
         ''' Opens a database file.
         ''' </summary>
         Friend Shared Function OpenFile(ByVal file As String) As SqliteConnection
-            Dim connection As New SqliteConnection("Data Source=" & file & ";Journal Mode=WAL;Synchronous=Normal")
+            Dim connection As New SqliteConnection("Data Source=" & file & ";Journal Mode=WAL")
             connection.Open()
             Run(connection, "PRAGMA busy_timeout=60000; PRAGMA foreign_keys=ON")
             Return connection
