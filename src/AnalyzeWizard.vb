@@ -318,8 +318,9 @@ Public Class AnalyzeWizard
 #Region " Procedure:  AnalyzeWizard_FormClosed"
     Private Sub AnalyzeWizard_FormClosed(ByVal sender As Object, _
        ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
-        ' Requires ParentForm to be a MainForm.
-        DirectCast(Me.ParentForm, MainForm).UpdateMenus()
+        ' Requires MdiParent to be a MainForm. MdiParent, as Mono has already taken the closed
+        ' child off its parent (ParentForm is Nothing) by now.
+        DirectCast(Me.MdiParent, MainForm).UpdateMenus()
     End Sub
 #End Region
 

@@ -28,7 +28,7 @@ Public Class CategoryForm
             Return "CategoryForm"
         ElseIf CType(wizard.mLagTime.gridLagTimes.DataSource, DataView).Table.Rows.Count = 0 Then
             ' First category page and no lag, so we skip the lag page entirely
-            Return "LagTimeForm"
+            Return "StratifierForm"
         Else
             Return MyBase.OnWizardBack
         End If

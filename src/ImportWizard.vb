@@ -977,7 +977,8 @@ Public Class ImportWizard
     End Sub
 
 	Private Sub WizardForm1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-		' Closing refreshes the menus of the parent, which must be a MainForm.
-		CType(Me.ParentForm, MainForm).UpdateMenus()
+		' Closing refreshes the menus of the parent, which must be a MainForm. MdiParent, as Mono has
+		' already taken the closed child off its parent (ParentForm is Nothing) by now.
+		CType(Me.MdiParent, MainForm).UpdateMenus()
 	End Sub
 End Class

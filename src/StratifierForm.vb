@@ -89,6 +89,7 @@ Public Class StratifierForm
             'There are no agents with lags  so go directly to the category page.  Don't 
             '  have to call Setwizardbuttons b/c the current index will always be 2 in this case
             parentWizard.mCategoryIndex = 0
+            parentWizard.mCategory.InitCategoryPage(0)
             ' An empty lag table means no checked stratifier belongs to an agent and no STAT
             ' stratifier was checked.
             Return "CategoryForm"

@@ -138,8 +138,8 @@ Public Class StratifyWizard
 
     Private Sub WizardForm1_WizardClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' The wizard must be hosted under MainForm, or the CType fails. The menus are refreshed
-        ' after it closes.
-        Dim ownerForm As MainForm = CType(ParentForm, MainForm)
+        ' after it closes. MdiParent, as Mono has already taken the closed child off its parent.
+        Dim ownerForm As MainForm = CType(MdiParent, MainForm)
         ownerForm.UpdateMenus()
     End Sub
 

@@ -91,7 +91,7 @@ Namespace Objects
                 mParentMajor = value
             End Set
         End Property
-        Private Property LabelDescription() As String
+        Public Property Label() As String
             Get
                 Return mLabel
             End Get

@@ -109,6 +109,18 @@ Namespace Tests.Jobs
             Return completed
         End Function
 
+        ''' <summary>
+        ''' Stratifies with the study's stratify options as Stratify with recent options does: the
+        ''' options applied, then StratifyEngine run as StratifyProgressForm runs it. With the
+        ''' options of a new study (no temporal stratifier) this is the simple stratification of the
+        ''' test data notes. Returns what StratifyEngine.Execute returned.
+        ''' </summary>
+        Protected Function Stratify() As Boolean
+            StratifyWizard.ApplyOptions(mStudy.StratifyOptions, mStudyConnection)
+            mStudy.StratifyOptions.Completed = False
+            Return New Ltas.Stratify.StratifyEngine().Execute(mSystemConnection, mStudyConnection, mStudy)
+        End Function
+
         ''' <summary>The rows a query on the study database gives.</summary>
         Protected Function Rows(ByVal sql As String) As DataRowCollection
             Dim table As New DataTable

@@ -19,6 +19,7 @@ Namespace Tests.Jobs
         Private mName As String = "ProjectJobs" & Date.Now.Ticks
         Private mFile As String = ProjectPath(mName)
 
+        ''' <summary>A project file in the folder Install makes, as the project dialogs start there.</summary>
         Private Shared Function ProjectPath(ByVal name As String) As String
             Return MainForm.GetLtasProjectRoot() & "\My LTAS Projects\" & name & ".ltas"
         End Function
@@ -57,6 +58,7 @@ Namespace Tests.Jobs
             DatabaseEngine.CloseStudyDatabase(mName)
         End Sub
 
+        ''' <summary>Drops the project if a failed test left it attached, and deletes its file.</summary>
         <TestFixtureTearDown()> Public Sub DropProject()
             DatabaseEngine.DeleteDatabase(mName)
             IO.File.Delete(mFile)
@@ -70,6 +72,7 @@ Namespace Tests.Jobs
             study.Load(mSystemConnection, Open.Database, file)
         End Function
 
+        ''' <summary>Close Project as miFile_Close_Click does.</summary>
         Private Sub Close(ByVal connection As SqlConnection)
             connection.Close()
             DatabaseEngine.CloseStudyDatabase(connection.Database)

@@ -1,7 +1,6 @@
 Imports NUnit.Framework
 Imports Ltas.Objects
 Imports Ltas.Database
-Imports Ltas.Stratify
 Imports System.Data.SqlClient
 Imports System.IO
 
@@ -9,14 +8,22 @@ Namespace Tests.Jobs
 
     ''' <summary>
     ''' The Manage Rates jobs through the calls their menu handlers make. Other fixtures import the
-    ''' same test map and set, so each test imports what it reads and leaves both in place.
+    ''' same test map and set, so these tests replace them and leave them in place.
     ''' </summary>
     <TestFixture()> Public Class RatesJobs
 
         Private mSystemConnection As SqlConnection
 
+        ''' <summary>
+        ''' Imports the test map and set (replacing them if there) as the viewer reads them.
+        ''' </summary>
         <TestFixtureSetUp()> Public Sub Setup()
             mSystemConnection = DatabaseEngine.OpenSystemConnection()
+            Dim engine As New RatesEngine()
+            Assert.AreEqual("", Messages(Sub()
+                                             engine.ImportCauseMap(DataPath("TestCauseMap.xml"), mSystemConnection, True)
+                                             engine.ImportRateSet(DataPath("TestRateSet.xml"), mSystemConnection, True)
+                                         End Sub))
         End Sub
 
         <TestFixtureTearDown()> Public Sub Teardown()
@@ -67,11 +74,7 @@ Namespace Tests.Jobs
         ''' A second import replaces the map under the same id, rows not doubled.
         ''' </summary>
         <Test()> Public Sub ImportCauseMap()
-            Dim engine As New RatesEngine()
-            Assert.AreEqual("", Messages(Sub()
-                                             engine.ImportCauseMap(DataPath("TestCauseMap.xml"), mSystemConnection, True)
-                                             engine.ImportCauseMap(DataPath("TestCauseMap.xml"), mSystemConnection, True)
-                                         End Sub))
+            Assert.AreEqual("", Messages(Sub() Call New RatesEngine().ImportCauseMap(DataPath("TestCauseMap.xml"), mSystemConnection, True)))
             Dim map As New CauseMapSet()
             map.Load(mSystemConnection, "TestMap")
             Assert.IsTrue(map.IsIcd)
@@ -88,11 +91,7 @@ Namespace Tests.Jobs
         ''' </summary>
         <Test()> Public Sub ImportRateSet()
             Dim engine As New RatesEngine()
-            Assert.AreEqual("", Messages(Sub()
-                                             engine.ImportCauseMap(DataPath("TestCauseMap.xml"), mSystemConnection, True)
-                                             engine.ImportRateSet(DataPath("TestRateSet.xml"), mSystemConnection, True)
-                                             engine.ImportRateSet(DataPath("TestRateSet.xml"), mSystemConnection, True)
-                                         End Sub))
+            Assert.AreEqual("", Messages(Sub() engine.ImportRateSet(DataPath("TestRateSet.xml"), mSystemConnection, True)))
             Assert.AreEqual("Rate set already exists named Test. Would you like to replace it?|", _
                 Messages(Sub() engine.ImportRateSet(DataPath("TestRateSet.xml"), mSystemConnection, False)))
             Dim rates As New RateSet()
@@ -102,7 +101,7 @@ Namespace Tests.Jobs
             Assert.AreEqual(New Integer() {2, 2, 5, 3}, New Integer() {rates.Genders.Count, rates.Races.Count, rates.Ages.Count, rates.CalendarPeriods.Count})
             Dim overflow As CalendarPeriod = CType(rates.CalendarPeriods(2), CalendarPeriod)
             Assert.AreEqual("1995 - {StudyEndDate}", overflow.Description)
-            Assert.AreEqual(New Date(1999, 12, 31), overflow.EndDate)
+            Assert.AreEqual(New Date(1995, 1, 1), overflow.BeginDate)
             Dim conn As SqlConnection = DatabaseEngine.OpenRateSetConnection("LTAS_Test")
             Try
                 Assert.AreEqual(300, Scalar(conn, "SELECT COUNT(*) FROM Rate WHERE MinorCauseID > @Id", 0))
@@ -128,9 +127,6 @@ Namespace Tests.Jobs
         ''' The viewer lists the set and shows the rates its filters pick.
         ''' </summary>
         <Test()> Public Sub ViewRates()
-            Dim engine As New RatesEngine()
-            engine.ImportCauseMap(DataPath("TestCauseMap.xml"), mSystemConnection, True)
-            engine.ImportRateSet(DataPath("TestRateSet.xml"), mSystemConnection, True)
             Dim form As New ViewRatesForm(mSystemConnection)
             Try
                 For Each item As RateSet In form.ctlRateFile.Items
@@ -140,10 +136,9 @@ Namespace Tests.Jobs
                 form.ctlRace.SelectedIndex = 1
                 form.ctlAge.SelectedIndex = 5
                 form.ctlCalPd.SelectedIndex = 2
-                Dim shown As DataTable = CType(form.ctlRates.DataSource, DataTable)
-                Assert.AreEqual(5, shown.Rows.Count)
+                Assert.AreEqual(5, CType(form.ctlRates.DataSource, DataTable).Rows.Count)
                 form.ctlMinor.SelectedIndex = 3
-                shown = CType(form.ctlRates.DataSource, DataTable)
+                Dim shown As DataTable = CType(form.ctlRates.DataSource, DataTable)
                 Assert.AreEqual(1, shown.Rows.Count)
                 Assert.AreEqual(0.0063, shown.Rows(0)("Rate"))
             Finally
@@ -169,8 +164,8 @@ Namespace Tests.Jobs
             "2132,1096;2133,2557;2143,1095;2211,1461;2221,1095;2222,1461;2231,731;2232,1461;2233,1461;2242,638;2243,365"
         Private mProject As String = Path.Combine(Path.GetTempPath(), "RatesPCJobs.ltp")
 
-        <TestFixtureSetUp()> Public Sub Stratify()
-            Assert.IsTrue(New StratifyEngine().Execute(mSystemConnection, mStudyConnection, mStudy))
+        <TestFixtureSetUp()> Public Sub StratifyStudy()
+            Assert.IsTrue(Stratify())
         End Sub
 
         Private Sub WritePC(ByVal suffix As String, ByVal header As Integer, ByVal records As String)
