@@ -216,6 +216,7 @@ Public Class ImportWizard
         Dim races As New RaceCollection
         races.Load(ratecon)
         mPersonRecoding.gridRaces.DataSource = GetRaces(races)
+        ratecon.Close()
 
 	End Sub
 

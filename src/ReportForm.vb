@@ -418,10 +418,10 @@ Public Class ReportForm
           writer.Write("</th><th>Person Years</th></tr>")
         Case "SMR", "PMR"
           writer.Write("<tr>")
-          ' A "Cause" stratifier gets separate Minor and Major columns, filled from VerticalID and
+          ' A "Cause" stratifier gets separate Major and Minor columns, filled from VerticalID and
           ' HorizontalID. Header cells and row cells must stay in step.
           If mVerticalStratifier.Trim = "Cause" Then
-            writer.Write("<th>Minor</th><th>Major</th><th>")
+            writer.Write("<th>Major</th><th>Minor</th><th>")
           Else
             writer.Write("<th>Category</th><th>")
           End If
