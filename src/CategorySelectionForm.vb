@@ -150,8 +150,8 @@ Public Class CategorySelectionForm
         Marshal.FreeCoTaskMem(lParam)
         Dim node As TreeNode
         ' Only a click on the node image toggles the check; a click on the label only selects the
-        ' node.
-        If (info.flags And TVHit.OnItemIcon) = TVHit.OnItemIcon Then
+        ' node. The tree's own hit test decides, as Mono leaves TVM_HITTEST unanswered (flags 0).
+        If Me.tvCategories.HitTest(info.pt).Location = TreeViewHitTestLocations.Image Then
             node = tvCategories.GetNodeAt(info.pt)
             If Not node Is Nothing Then
                 ' Categories suppress the prompt; outcomes pass False so the major/minor question
@@ -180,7 +180,7 @@ Public Class CategorySelectionForm
         Marshal.PtrToStructure(lParam, info)
         Marshal.FreeCoTaskMem(lParam)
         Dim node As TreeNode
-        If (info.flags And TVHit.OnItemIcon) = TVHit.OnItemIcon Then
+        If Me.tvOutcomes.HitTest(info.pt).Location = TreeViewHitTestLocations.Image Then
             node = tvOutcomes.GetNodeAt(info.pt)
             If Not node Is Nothing Then
                 Me.ChangeNodeState(node, False)

@@ -9,14 +9,14 @@ Public Class ReportList
 
     ''' <summary>
     ''' Fills the list with the names of the [Option] rows of type "Report", the rows Report.Insert
-    ''' writes. The connection must already be open.
+    ''' writes, less the unnamed copy of the last run. The connection must already be open.
     ''' </summary>
     Public Sub Load(ByVal connection As SqlConnection)
         If connection Is Nothing Then
             Throw New ArgumentNullException("connection")
         End If
         Dim command As SqlCommand = connection.CreateCommand
-        command.CommandText = "SELECT Name FROM [Option] WHERE Type = @Type ORDER BY Name"
+        command.CommandText = "SELECT Name FROM [Option] WHERE Type = @Type AND Name <> '' ORDER BY Name"
         command.CommandType = CommandType.Text
         command.Parameters.Add("@Type", SqlDbType.VarChar, 20)
         command.Parameters("@Type").Value = "Report"

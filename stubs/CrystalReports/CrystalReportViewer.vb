@@ -172,6 +172,13 @@ Namespace Global.CrystalDecisions.Windows.Forms
                 If zoomLevel = 2 Then size = Math.Min(size, size * mGrid.Height / ((mGrid.RowCount + 1) * mGrid.RowTemplate.Height))
             End If
             mGrid.Font = New Font(Font.FontFamily, Math.Max(size, 2))
+            ' Mono's grid gives its cell style a font of its own, which a new grid font leaves as is,
+            ' and sizes its rows (too low for the text) and columns to the cells only when told.
+            mGrid.DefaultCellStyle.Font = mGrid.Font
+            For Each row As DataGridViewRow In mGrid.Rows
+                row.Height = mGrid.Font.Height + 8
+            Next
+            If zoomLevel > 2 Then mGrid.AutoResizeColumns()
         End Sub
 
         ''' <summary>

@@ -42,10 +42,11 @@ Namespace Tests.Jobs
         ''' <summary>
         ''' The Analyze wizard as its menu item opens it, walked as a user: the style page; each
         ''' named group node clicked until it reaches its state (1 its categories, 3 with totals),
-        ''' others cleared; all causes or none; the axes and the name to save under; Finish.
+        ''' others cleared (causes as the last run left them); the axes and the name to save under;
+        ''' Finish.
         ''' Returns the pages passed and leaves the report form it opened in Shown.
         ''' </summary>
-        Private Function RunWizard(ByVal style As String, ByVal grid As Boolean, ByVal groups As String, ByVal causes As Boolean, ByVal across As String, ByVal down As String, ByVal name As String) As String
+        Private Function RunWizard(ByVal style As String, ByVal grid As Boolean, ByVal groups As String, ByVal across As String, ByVal down As String, ByVal name As String) As String
             Dim wizard As New AnalyzeWizard(mSystemConnection, mStudyConnection, "", mStudy)
             wizard.MdiParent = mMain
             wizard.Show()
@@ -53,8 +54,8 @@ Namespace Tests.Jobs
             Dim page As ReportStyleForm = wizard.mReportStyle
             Dim button As RadioButton = If(style = "PY", page.rbPersonYears, If(style = "SRR", page.rbDirectStandardization, page.rbObservedExpected))
             button.Checked = True
-            wizard.mReportStyle.rbGrid.Checked = grid
-            wizard.mReportStyle.rbList.Checked = Not grid
+            page.rbGrid.Checked = grid
+            page.rbList.Checked = Not grid
             wizard.m_nextButton.PerformClick()
             RunWizard &= " " & wizard.CurrentPage.Name
             For Each node As TreeNode In wizard.mCategorySelection.tvCategories.Nodes
@@ -66,10 +67,6 @@ Namespace Tests.Jobs
                     wizard.mCategorySelection.ChangeNodeState(node, True)
                 Loop
             Next
-            Dim causesNode As TreeNode = wizard.mCategorySelection.tvOutcomes.Nodes(0)
-            Do While (causesNode.ImageIndex = 3) <> causes
-                wizard.mCategorySelection.ChangeNodeState(causesNode, True)
-            Loop
             wizard.m_nextButton.PerformClick()
             RunWizard &= " " & wizard.CurrentPage.Name
             If grid Then wizard.mReportOptions.cmboHorizontal.SelectedItem = across
@@ -119,7 +116,7 @@ Namespace Tests.Jobs
         ''' </summary>
         <Test()> Public Sub WizardFinish()
             Assert.AreEqual("ReportStyleForm CategorySelectionForm ReportOptionsForm AnalyzeFinalPageForm", _
-                RunWizard("SMR", True, "Gender=1|Calendar Period=1", False, "Gender", "Calendar Period", "By period"))
+                RunWizard("SMR", True, "Gender=1|Calendar Period=1", "Gender", "Calendar Period", "By period"))
             Dim result As Hashtable = Cells(Document(Shown()).Database.Tables(0).Data, 6)
             Assert.AreEqual(12, result.Count)
             Assert.AreEqual("2 0.295874 6.759636 0.818623 24.418129", result("/1990-1994/Male"))
@@ -127,6 +124,7 @@ Namespace Tests.Jobs
             Assert.AreEqual("6 0.895828 6.697717 2.457944 14.578109 **", result("/Total/Total"))
             Assert.IsTrue(Report.Exists(mStudyConnection, "By period") And Report.Exists(mStudyConnection, ""))
             Assert.IsNotNull(ReportItem("By period"))
+            Assert.IsNull(ReportItem(""))
         End Sub
 
         ''' <summary>
@@ -134,7 +132,7 @@ Namespace Tests.Jobs
         ''' naming a gender the project lacks is outdated: Execute leaves it to the wizard.
         ''' </summary>
         <Test()> Public Sub SavedReportRunsAgain()
-            RunWizard("PY", False, "Age=1", False, "", "Age", "By age")
+            RunWizard("PY", False, "Age=1", "", "Age", "By age")
             Shown().Dispose()
             ReportItem("By age").PerformClick()
             Dim result As Hashtable = Cells(Document(Shown()).Database.Tables(0).Data, 1)
@@ -158,7 +156,7 @@ Namespace Tests.Jobs
         ''' Finish runs it again (the hand-computed SRR of women against men), then deleted.
         ''' </summary>
         <Test()> Public Sub ManageReports()
-            RunWizard("SRR", True, "Gender=1|Calendar Period=1", False, "Gender", "Calendar Period", "Managed")
+            RunWizard("SRR", True, "Gender=1|Calendar Period=1", "Gender", "Calendar Period", "Managed")
             Dim reports As New ReportList
             reports.Load(mStudyConnection)
             Dim rename As New RenameReportForm(reports, reports.IndexOf("Managed"))
@@ -167,6 +165,7 @@ Namespace Tests.Jobs
             rename.btnOK.PerformClick()
             Assert.AreEqual(DialogResult.OK, rename.DialogResult)
             Report.Rename(mStudyConnection, "Managed", rename.NewReportName)
+            rename.Dispose()
             Dim manage As New ManageReportForm(mStudyConnection)
             manage.Show()
             manage.lstReports.SelectedItem = "Renamed"
@@ -189,6 +188,7 @@ Namespace Tests.Jobs
             deleted.Name = manage.CustomizeReport
             deleted.Delete(mStudyConnection)
             Assert.IsFalse(Report.Exists(mStudyConnection, "Renamed"))
+            manage.Dispose()
         End Sub
 
         ''' <summary>
@@ -197,7 +197,7 @@ Namespace Tests.Jobs
         ''' printed (there is no printer here: it says so).
         ''' </summary>
         <Test()> Public Sub ReportViewer()
-            RunWizard("SMR", True, "Gender=1|Calendar Period=1", False, "Gender", "Calendar Period", "")
+            RunWizard("SMR", True, "Gender=1|Calendar Period=1", "Gender", "Calendar Period", "")
             Dim frm As ReportForm = Shown()
             Dim html As New StringWriter
             GetType(ReportForm).GetMethod("ExportGridHTML", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {html})
@@ -222,7 +222,7 @@ Namespace Tests.Jobs
                 If TypeOf part Is Label Then header = part
             Next
             frm.mi200Pct.PerformClick()
-            Assert.AreEqual(frm.CrystalReportViewer1.Font.Size * 2, grid.Font.Size, 0.01)
+            Assert.AreEqual(frm.CrystalReportViewer1.Font.Size * 2, grid.Rows(0).Cells(0).InheritedStyle.Font.Size, 0.01)
             Dim search As New ReportSearchForm(frm.CrystalReportViewer1)
             search.Show()
             search.txtSearch.Text = "000000015"
@@ -290,7 +290,7 @@ Namespace Tests.Jobs
         <Test()> Public Sub ProportionateMortality()
             mStudy.RateSet.Proportions = True
             Try
-                RunWizard("SMR", False, "Gender=1", False, "", "Gender", "")
+                RunWizard("SMR", False, "Gender=1", "", "Gender", "")
             Finally
                 mStudy.RateSet.Proportions = False
             End Try
