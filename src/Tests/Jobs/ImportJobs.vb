@@ -1,6 +1,5 @@
 Imports System.IO
 Imports NUnit.Framework
-Imports CrystalDecisions.CrystalReports.Engine
 Imports Ltas.Objects
 
 Namespace Tests.Jobs
@@ -18,21 +17,6 @@ Namespace Tests.Jobs
                 Rows("SELECT COUNT(*) FROM Outcome")(0)(0), Rows("SELECT COUNT(*) FROM History")(0)(0), _
                 Rows("SELECT COUNT(*) FROM Exceptions")(0)(0)))
         End Sub
-
-        ''' <summary>A report's text as ReportForm shows it, built as MainForm builds the form.</summary>
-        Private Function ReportText(ByVal report As String, Optional ByVal data As DataSet = Nothing) As String
-            Dim frm As ReportForm
-            If data Is Nothing Then
-                frm = New ReportForm(report, mStudyConnection, mSystemConnection, mStudy)
-            Else
-                frm = New ReportForm(report, mStudyConnection, mSystemConnection, mStudy, data)
-            End If
-            Dim file As String = Path.GetTempFileName()
-            CType(frm.CrystalReportViewer1.ReportSource, ReportDocument).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.RichText, file)
-            frm.Dispose()
-            ReportText = IO.File.ReadAllText(file)
-            IO.File.Delete(file)
-        End Function
 
         ''' <summary>
         ''' Import Wizard with the current options: fixed pages forward and back, then the delimited

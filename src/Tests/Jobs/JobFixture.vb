@@ -1,4 +1,6 @@
 Imports System.Data.SqlClient
+Imports System.IO
+Imports CrystalDecisions.CrystalReports.Engine
 Imports NUnit.Framework
 Imports Ltas.Database
 Imports Ltas.Objects
@@ -128,6 +130,21 @@ Namespace Tests.Jobs
             table.Load(reader)
             reader.Close()
             Return table.Rows
+        End Function
+
+        ''' <summary>A report's text as ReportForm shows it, built as MainForm builds the form.</summary>
+        Protected Function ReportText(ByVal report As String, Optional ByVal data As DataSet = Nothing) As String
+            Dim frm As ReportForm
+            If data Is Nothing Then
+                frm = New ReportForm(report, mStudyConnection, mSystemConnection, mStudy)
+            Else
+                frm = New ReportForm(report, mStudyConnection, mSystemConnection, mStudy, data)
+            End If
+            Dim file As String = Path.GetTempFileName()
+            CType(frm.CrystalReportViewer1.ReportSource, ReportDocument).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.RichText, file)
+            frm.Dispose()
+            ReportText = IO.File.ReadAllText(file)
+            IO.File.Delete(file)
         End Function
 
     End Class
