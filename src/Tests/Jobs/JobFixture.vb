@@ -23,13 +23,7 @@ Namespace Tests.Jobs
 
         <TestFixtureSetUp()> Public Sub CreateStudy()
             mSystemConnection = DatabaseEngine.OpenSystemConnection()
-            Dim rates As New RateSetCollection
-            rates.Load(mSystemConnection)
-            If Not rates.ContainsKey("ltas_test") Then
-                Dim engine As New RatesEngine
-                engine.ImportCauseMap(DataPath("Rates\TestCauseMap.xml"), mSystemConnection, True)
-                engine.ImportRateSet(DataPath("Rates\TestRateSet.xml"), mSystemConnection, True)
-            End If
+            ImportTestRates(mSystemConnection)
 
             mStudy = New Study
             mStudy.DatabaseName = "Job" & Me.GetType().Name & Date.Now.Ticks
@@ -48,6 +42,17 @@ Namespace Tests.Jobs
             Assert.IsTrue(Import(), "import failed")
         End Sub
 
+        ''' <summary>Imports the test cause map and rate set if missing, as Manage Rates does.</summary>
+        Friend Shared Sub ImportTestRates(ByVal systemConnection As SqlConnection)
+            Dim rates As New RateSetCollection
+            rates.Load(systemConnection)
+            If Not rates.ContainsKey("ltas_test") Then
+                Dim engine As New RatesEngine
+                engine.ImportCauseMap(DataPath("Rates\TestCauseMap.xml"), systemConnection, True)
+                engine.ImportRateSet(DataPath("Rates\TestRateSet.xml"), systemConnection, True)
+            End If
+        End Sub
+
         <TestFixtureTearDown()> Public Sub DropStudy()
             If Not mStudyConnection Is Nothing Then mStudyConnection.Close()
             If Not mSystemConnection Is Nothing Then mSystemConnection.Close()
@@ -58,7 +63,7 @@ Namespace Tests.Jobs
         ''' Full path of a file under Tests\Data, as BaseTestFixture.GetTestPath builds it, made absolute
         ''' (Mono's File.Exists maps "\" only in a path that holds a "/").
         ''' </summary>
-        Protected Shared Function DataPath(ByVal name As String) As String
+        Protected Friend Shared Function DataPath(ByVal name As String) As String
             Dim root As String = Application.StartupPath
             Return IO.Path.GetFullPath(root.Substring(0, root.LastIndexOf("\") + 1) & "Tests\Data\" & name)
         End Function

@@ -30,13 +30,7 @@ Namespace Tests.Jobs
         ''' </summary>
         <TestFixtureSetUp()> Public Sub NewProject()
             mSystemConnection = DatabaseEngine.OpenSystemConnection()
-            Dim rates As New RateSetCollection
-            rates.Load(mSystemConnection)
-            If Not rates.ContainsKey("ltas_test") Then
-                Dim engine As New RatesEngine
-                engine.ImportCauseMap("Tests\Data\Rates\TestCauseMap.xml", mSystemConnection, True)
-                engine.ImportRateSet("Tests\Data\Rates\TestRateSet.xml", mSystemConnection, True)
-            End If
+            JobFixture.ImportTestRates(mSystemConnection)
             Dim study As New Study
             study.DatabaseName = mName
             study.DatabaseFile = mFile

@@ -31,8 +31,7 @@ Namespace Tests.Jobs
         End Sub
 
         Private Shared Function DataPath(ByVal name As String) As String
-            Dim path As String = Application.StartupPath
-            Return path.Substring(0, path.LastIndexOf("\") + 1) & "Tests\Data\Rates\" & name
+            Return JobFixture.DataPath("Rates\" & name)
         End Function
 
         Private Shared Function Scalar(ByVal conn As SqlConnection, ByVal sql As String, ByVal id As Integer) As Object
