@@ -1,6 +1,6 @@
 -- Schema of a study (project) database at revision 2: the templates Setup\LTAS_EmptyStudy_Data.MDF
 -- (copied for each new study) and Setup\LTAS_Study_Data.MDF (the sample cohort, installed as
--- "Sample Cohort.ltas"). The build runs this script through sqlite3 for each of them.
+-- "Sample Cohort.ltas", through SampleCohort.sql). The build runs this script through sqlite3.
 -- Column types are SQL Server type names, as the stand-in (stubs/SqlServer) types each value by
 -- its declared column type. An identity column (int IDENTITY on SQL Server, reseeded by
 -- DatabaseEngine.ClearTable) is written INTEGER PRIMARY KEY AUTOINCREMENT, read as int.

@@ -98,6 +98,25 @@ Namespace Tests.Jobs
         End Sub
 
         ''' <summary>
+        ''' The sample cohort that Install puts in the projects folder opens, and Import Wizard is
+        ''' built as miImport_Wizard_Click builds it, on the defaults of a new project.
+        ''' </summary>
+        <Test()> Public Sub InstalledSampleOpensImportWizard()
+            Dim study As Study = Nothing
+            Dim connection As SqlConnection = Open(ProjectPath("Sample Cohort"), study)
+            Try
+                Dim wizard As New ImportWizard(mSystemConnection, connection, study, False)
+                wizard.Show()
+                Assert.AreEqual("ImportOptionsForm", wizard.CurrentPage.Name)
+                Assert.AreEqual(New Date(1900, 1, 1), wizard.mProjectOptions.dtStudyStart.Value)
+                Assert.IsFalse(study.ImportOptions.Completed)
+                wizard.Dispose()
+            Finally
+                Close(connection)
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' A second new project of a name still attached meets error 1801: the old one is dropped
         ''' and the template attached afresh. Dropping it deletes its file.
         ''' </summary>
