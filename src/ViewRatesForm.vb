@@ -97,37 +97,37 @@ Public Class ViewRatesForm
             ' it is only run once a filter has been added.
             selectCommand.CommandText = "select GenCatID, RaceCatID, AgeCatID, CalPdID, MinorCauseID, Rate from Rate where "
             Dim whereClause As String = ""
-            ' Index 0 is the "All" entry, so position n is sent as ID n. This only matches when
-            ' the combo lists the categories in ID order starting at 1 with no gaps.
+            ' Index 0 is the "All" entry. Otherwise the chosen entry's id is sent: a minor entry
+            ' begins with its minor number, the other combos hold the category objects.
             If ctlMinor.SelectedIndex > 0 Then
                 ' whereClause is empty for the first filter and " And" after it, joining the
                 ' conditions without a leading And.
                 selectCommand.CommandText &= whereClause
-                selectCommand.CommandText &= " MinorCauseID = " & ctlMinor.SelectedIndex
+                selectCommand.CommandText &= " MinorCauseID = " & CInt(ctlMinor.SelectedItem.ToString().Split(" "c)(0))
                 whereClause = " And"
                 filters = True
             End If
             If ctlGender.SelectedIndex > 0 Then
                 selectCommand.CommandText &= whereClause
-                selectCommand.CommandText &= " GenCatID = " & ctlGender.SelectedIndex
+                selectCommand.CommandText &= " GenCatID = " & CType(ctlGender.SelectedItem, Objects.Gender).Id
                 whereClause = " And"
                 filters = True
             End If
             If ctlRace.SelectedIndex > 0 Then
                 selectCommand.CommandText &= whereClause
-                selectCommand.CommandText &= " RaceCatID = " & ctlRace.SelectedIndex
+                selectCommand.CommandText &= " RaceCatID = " & CType(ctlRace.SelectedItem, Objects.Race).Id
                 whereClause = " And"
                 filters = True
             End If
             If ctlAge.SelectedIndex > 0 Then
                 selectCommand.CommandText &= whereClause
-                selectCommand.CommandText &= " AgeCatID = " & ctlAge.SelectedIndex
+                selectCommand.CommandText &= " AgeCatID = " & CType(ctlAge.SelectedItem, Objects.Age).Id
                 whereClause = " And"
                 filters = True
             End If
             If ctlCalPd.SelectedIndex > 0 Then
                 selectCommand.CommandText &= whereClause
-                selectCommand.CommandText &= " CalPdID = " & ctlCalPd.SelectedIndex
+                selectCommand.CommandText &= " CalPdID = " & CType(ctlCalPd.SelectedItem, Objects.CalendarPeriod).Id
                 whereClause = " And"
                 filters = True
             End If
