@@ -121,7 +121,7 @@ Namespace Global.System.Data.SqlClient
             If mAttached.Contains(name.ToLowerInvariant()) Then Return
             Dim file As String = SqlInstance.FileOf(name)
             If file Is Nothing Then Throw New SqlException(911, "Could not locate entry in sysdatabases for database '" & name & "'. No entry found with that name. Make sure that the name is entered correctly.")
-            SqlInstance.Run(Inner, "ATTACH DATABASE '" & file.Replace("'", "''") & "' AS [" & name & "]")
+            SqlInstance.Run(Inner, "ATTACH DATABASE '" & file.Replace("'", "''") & "' AS " & SqlInstance.Quote(name))
             mAttached.Add(name.ToLowerInvariant())
         End Sub
 
@@ -135,7 +135,7 @@ Namespace Global.System.Data.SqlClient
             If mReaders.Count > 0 OrElse mInner Is Nothing Then Return
             For Each name As String In mAttached.ToArray()
                 Try
-                    SqlInstance.Run(mInner, "DETACH DATABASE [" & name & "]")
+                    SqlInstance.Run(mInner, "DETACH DATABASE " & SqlInstance.Quote(name))
                     mAttached.Remove(name)
                 Catch ex As SqlException
                 End Try

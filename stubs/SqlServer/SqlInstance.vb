@@ -27,7 +27,9 @@ Namespace Global.System.Data.SqlClient
             Friend ReadOnly Parameters As New List(Of String)
         End Class
 
-        Private Const NamePattern As String = "(\[(?:[^\]]|\]\])+\]|\w+)"
+        ''' <summary>A T-SQL bracketed name, each "]" in it doubled.</summary>
+        Private Const Bracketed As String = "\[(?:[^\]]|\]\])+\]"
+        Private Const NamePattern As String = "(" & Bracketed & "|\w+)"
         Private Shared ReadOnly mUse As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
 
 #Region "Catalog"
@@ -270,6 +272,13 @@ Namespace Global.System.Data.SqlClient
             Return name
         End Function
 
+        ''' <summary>
+        ''' A name as SQLite takes any name: in double quotes, each '"' doubled.
+        ''' </summary>
+        Friend Shared Function Quote(ByVal name As String) As String
+            Return """" & name.Replace("""", """""") & """"
+        End Function
+
 #End Region
 
 #Region "Translation"
@@ -282,9 +291,11 @@ Namespace Global.System.Data.SqlClient
         Friend Shared Function Translate(ByVal sql As String, ByVal database As String) As Translation
             Dim result As New Translation
             Dim literals As New List(Of String)
-            ' String literals are set aside so nothing below rewrites their text.
-            Dim masked As String = Regex.Replace(sql, "(?<!\w)N?'(?:[^']|'')*'", _
+            ' String literals are set aside so nothing below rewrites their text; a quote inside a
+            ' bracketed name starts none.
+            Dim masked As String = Regex.Replace(sql, Bracketed & "|(?<!\w)N?'(?:[^']|'')*'", _
                 Function(m As Match)
+                    If m.Value.StartsWith("[") Then Return m.Value
                     literals.Add(m.Value.Substring(m.Value.IndexOf("'")))
                     Return ChrW(1) & (literals.Count - 1) & ChrW(1)
                 End Function)
@@ -302,12 +313,12 @@ Namespace Global.System.Data.SqlClient
         ''' </summary>
         Private Shared Function Rewrite(ByVal sql As String, ByVal database As String, ByVal literals As List(Of String), ByVal result As Translation) As String
             Dim options As RegexOptions = RegexOptions.IgnoreCase
-            sql = Regex.Replace(sql, "(\[[^\]]+\]|\b[A-Za-z_]\w*)\s*\.\s*(?:\[dbo\]|dbo)?\s*\.\s*(?=[\[A-Za-z_])", _
+            sql = Regex.Replace(sql, "(" & Bracketed & "|\b[A-Za-z_]\w*)\s*\.\s*(?:\[dbo\]|dbo)?\s*\.\s*(?=[\[A-Za-z_])", _
                 Function(m As Match)
                     Dim other As String = Unquote(m.Groups(1).Value)
                     If String.Equals(other, database, StringComparison.OrdinalIgnoreCase) Then Return "main."
                     If Not result.Databases.Contains(other) Then result.Databases.Add(other)
-                    Return "[" & other & "]."
+                    Return Quote(other) & "."
                 End Function, options)
             sql = Regex.Replace(sql, "(?:\[dbo\]|\bdbo)\s*\.\s*", "", options)
             sql = Regex.Replace(sql, "\bISNULL\s*\(", "IFNULL(", options)
@@ -325,6 +336,8 @@ Namespace Global.System.Data.SqlClient
                     If Not result.Parameters.Contains(parameter) Then result.Parameters.Add(parameter)
                     Return parameter
                 End Function)
+            ' SQLite has no "]]" in brackets: a name holding "]" is handed on in double quotes.
+            sql = Regex.Replace(sql, Bracketed, Function(m As Match) If(m.Value.Contains("]]"), Quote(Unquote(m.Value)), m.Value))
             Return Regex.Replace(sql, ChrW(1) & "(\d+)" & ChrW(1), Function(m As Match) literals(CInt(m.Groups(1).Value)))
         End Function
 
@@ -353,14 +366,14 @@ Namespace Global.System.Data.SqlClient
             Dim columns As New List(Of String)
             Dim exprs As New List(Of String)
             For Each item As String In items
-                Dim m As Match = Regex.Match(item, "^(.*?)\s+AS\s+(\[[^\]]*\]|\w+)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                Dim m As Match = Regex.Match(item, "^(.*?)\s+AS\s+" & NamePattern & "$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                 Dim expr As String = If(m.Success, m.Groups(1).Value, item)
                 Dim k As Integer = groups.FindIndex(Function(g As String) Key(g) = Key(expr))
                 exprs.Add(Key(expr))
                 If k < 0 Then
                     columns.Add(item)
                 Else
-                    columns.Add(masks(k) & " AS " & If(m.Success, m.Groups(2).Value, "[" & Unquote(expr.Substring(expr.LastIndexOf(".") + 1)) & "]"))
+                    columns.Add(masks(k) & " AS " & If(m.Success, m.Groups(2).Value, "[" & Unquote(expr.Substring(expr.LastIndexOf(".") + 1)).Replace("]", "]]") & "]"))
                 End If
             Next
             Dim orders As New List(Of String)

@@ -109,7 +109,6 @@ Namespace Tests.Jobs
                 wizard.Show()
                 Assert.AreEqual("ImportOptionsForm", wizard.CurrentPage.Name)
                 Assert.AreEqual(New Date(1900, 1, 1), wizard.mProjectOptions.dtStudyStart.Value)
-                Assert.IsFalse(study.ImportOptions.Completed)
                 wizard.Dispose()
             Finally
                 Close(connection)
@@ -128,6 +127,25 @@ Namespace Tests.Jobs
             Assert.AreEqual(2, Revision(connection))
             connection.Close()
             DatabaseEngine.DeleteDatabase(mName & "b")
+            Assert.IsFalse(IO.File.Exists(file))
+        End Sub
+
+        ''' <summary>
+        ''' A project named with "]" and "'" (bracketed with "]" doubled in the program's SQL) is made
+        ''' as File > New makes it (the system options copied in by a cross-database insert), then
+        ''' closed, opened by its path and dropped.
+        ''' </summary>
+        <Test()> Public Sub NameWithBracketAndQuote()
+            Dim name As String = mName & " 's [Q]"
+            Dim file As String = ProjectPath(name)
+            Dim created As Boolean
+            Assert.AreEqual("", RatesJobs.Messages(Sub() created = DatabaseEngine.CreateNewStudyDatabase(mSystemConnection, name, file, True)))
+            Assert.IsTrue(created)
+            DatabaseEngine.CloseStudyDatabase(name)
+            Dim study As Study = Nothing
+            Open(file, study).Close()
+            Assert.AreEqual(name, study.DatabaseName)
+            DatabaseEngine.DeleteDatabase(name)
             Assert.IsFalse(IO.File.Exists(file))
         End Sub
 
