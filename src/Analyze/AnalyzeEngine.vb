@@ -176,19 +176,20 @@ Namespace Analyze
             ' on a second connection while the observed reader uses mStudyConnection. Only the
             ' second connection is closed here.
             Dim conn As New SqlClient.SqlConnection(mStudyConnection.ConnectionString)
-            conn.Open()
-            ' Both queries must produce the same column layout. The ordinals from the last
-            ' AnalyzeReader call are applied to both readers.
-            Dim nReader As SqlClient.SqlDataReader = AnalyzeReader(mStudyConnection, "CohortNumerator", "N", False)
-            Dim expReader As SqlClient.SqlDataReader
-            ' With proportions, expected deaths come from the numerator (rate × N). Otherwise they
-            ' come from the denominator (person-time × rate).
-            If mStudy.RateSet.Proportions Then
-                expReader = AnalyzeReader(conn, "CohortNumerator", "Expected", False)
-            Else
-                expReader = AnalyzeReader(conn, "CohortDenominator", "Expected", False)
-            End If
+            Dim nReader As SqlClient.SqlDataReader = Nothing
+            Dim expReader As SqlClient.SqlDataReader = Nothing
             Try
+                conn.Open()
+                ' Both queries must produce the same column layout. The ordinals from the last
+                ' AnalyzeReader call are applied to both readers.
+                nReader = AnalyzeReader(mStudyConnection, "CohortNumerator", "N", False)
+                ' With proportions, expected deaths come from the numerator (rate × N). Otherwise they
+                ' come from the denominator (person-time × rate).
+                If mStudy.RateSet.Proportions Then
+                    expReader = AnalyzeReader(conn, "CohortNumerator", "Expected", False)
+                Else
+                    expReader = AnalyzeReader(conn, "CohortDenominator", "Expected", False)
+                End If
                 Dim table As DataTable = ds.Tables(0)
                 Dim lastPageHeader As String = Nothing
                 Dim lastDiseaseHeader As String
@@ -418,10 +419,10 @@ Namespace Analyze
                     Next
                 End If
             Finally
-                ' Closing a reader that is already closed is harmless, so both readers are closed
-                ' unconditionally.
-                nReader.Close()
-                expReader.Close()
+                ' Closing a reader that is already closed is harmless, so every reader that was
+                ' opened is closed.
+                If Not nReader Is Nothing Then nReader.Close()
+                If Not expReader Is Nothing Then expReader.Close()
                 conn.Close()
             End Try
             Return ds
@@ -1225,6 +1226,7 @@ Namespace Analyze
             Next
             Dim ds As DataSet = New Data.PersonYearsGridDataSet
             Dim reader As SqlClient.SqlDataReader = AnalyzeReader(mStudyConnection, "CohortDenominator", "Denom", False)
+            Try
             Dim table As DataTable = ds.Tables(0)
             If Not reader.Read Then reader.Close()
             Dim lastPageHeader As String
@@ -1291,7 +1293,9 @@ Namespace Analyze
                     Next
                 Next
             Loop
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             Return ds
         End Function
 
@@ -1778,9 +1782,12 @@ Namespace Analyze
                     gc.Append(cause.Minor)
                     delim = ","
                 ElseIf ParentMajor = cause.ParentMajor Then
-                    gc.Append(delim)
-                    gc.Append(GetCauses(cause.Major))
-                    If gc.Length > 0 Then delim = ","
+                    Dim subCauses As String = GetCauses(cause.Major)
+                    If subCauses.Length > 0 Then
+                        gc.Append(delim)
+                        gc.Append(subCauses)
+                        delim = ","
+                    End If
                 End If
             Next
             Return gc.ToString
