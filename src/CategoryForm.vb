@@ -274,7 +274,7 @@ Public Class CategoryForm
         End If
 
         ' Row 0 is the locked zero row whenever lagging applies.
-        If oneZero And Me.gridCategories.CurrentRow.Index = 0 Then
+        If oneZero And e.Row.Index = 0 Then
             e.Cancel = True
         End If
     End Sub
