@@ -26,7 +26,7 @@ Public Class CategorySelectionForm
     ''' from this buffer and writes flags and hItem back. It is a class, so PtrToStructure fills
     ''' this same instance.
     ''' </summary>
-    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Pack:=1)> Private Class TV_HITTESTINFO
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential)> Private Class TV_HITTESTINFO
         Public pt As Point
         Public flags As TVHit
         Public hItem As IntPtr
@@ -90,7 +90,7 @@ Public Class CategorySelectionForm
     End Sub
 
     ''' <summary>
-    ''' A CHECK_NONE parent becomes CHECK_NO_PARENT after its own ancestors are updated. A
+    ''' A CHECK_NONE parent becomes CHECK_NO_PARENT before its own ancestors are updated. A
     ''' CHECK_FULL or CHECK_PARENT_AND_SOME_CHILDREN parent is recomputed from its direct children
     ''' only. A CHECK_NO_PARENT parent is left as is.
     ''' </summary>
@@ -103,10 +103,10 @@ Public Class CategorySelectionForm
                 'If you select a category node that results in partial selection (not checkbox) of the parent category, then the parent category will change to selection while the category node that was selected goes in to partial selection (almost checkbox) mode.
 
                 'This case is achieved by calling the CheckParent routine recursively for the ancestors of the parent.
-                'the parent then gets changed to a CHECK_NO_PARENT (no parent, all children)
-                Me.CheckParent(node)
+                'the parent first gets changed to a CHECK_NO_PARENT (no parent, all children)
                 node.ImageIndex = CHECK_NO_PARENT
                 node.SelectedImageIndex = CHECK_NO_PARENT
+                Me.CheckParent(node)
             ElseIf node.ImageIndex <> CHECK_NO_PARENT Then
                 'this is the case where either the Parent and Some children are checked or Parent with all children are checked.  The easier of the two cases is when parent and some children
                 'are checked.  This is not a design case that gets covered on it's own, but is covered after the other cases do a check on the child nodes.
