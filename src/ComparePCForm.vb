@@ -90,11 +90,12 @@ Public Class ComparePCForm
     ''' </summary>
     Private Shared Sub CompareTables(ByVal table As String, ByVal reader1 As BinaryReader, ByVal command2 As SqlCommand)
 
-        Dim reader2 As SqlDataReader = command2.ExecuteReader()
+        Dim reader2 As SqlDataReader = Nothing
 
         Dim DataTolDiff As Integer = 0
 
         Try
+            reader2 = command2.ExecuteReader()
             While reader1.PeekChar <> -1
                 Dim pcArray As ArrayList
                 If table = "Observed Deaths" Then
@@ -159,7 +160,9 @@ Public Class ComparePCForm
             End If
         Finally
             reader1.Close()
-            reader2.Close()
+            If Not reader2 Is Nothing Then
+                reader2.Close()
+            End If
         End Try
 
     End Sub
@@ -167,7 +170,7 @@ Public Class ComparePCForm
     Public Shared Function OpenObservedDeaths(ByVal studyFile As String) As BinaryReader
         ' The data file sits beside the project file, for example test09.ltp becomes test09ob.dat.
         ' Reading starts after the first 132 bytes.
-        Dim reader1 As New BinaryReader(New FileStream(studyFile.Replace(".ltp", "ob.dat"), FileMode.Open))
+        Dim reader1 As New BinaryReader(New FileStream(Replace(studyFile, ".ltp", "ob.dat", Compare:=CompareMethod.Text), FileMode.Open))
         reader1.BaseStream.Seek(128 + 4, SeekOrigin.Begin)
         Return reader1
     End Function
@@ -198,7 +201,7 @@ Public Class ComparePCForm
     End Function
 
     Public Shared Function OpenPersonYears(ByVal studyFile As String) As BinaryReader
-        Dim reader2 As New BinaryReader(New FileStream(studyFile.Replace(".ltp", "py.dat"), FileMode.Open))
+        Dim reader2 As New BinaryReader(New FileStream(Replace(studyFile, ".ltp", "py.dat", Compare:=CompareMethod.Text), FileMode.Open))
         ' Reading starts after the first 136 bytes.
         reader2.BaseStream.Seek(128 + 8, SeekOrigin.Begin)
         Return reader2
