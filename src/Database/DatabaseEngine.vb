@@ -153,13 +153,16 @@ Public Class DatabaseEngine
         If Not IsOnNetworkDrive(dbpath) Then
 
             Dim connection As SqlConnection = OpenDatabase("master")
-            Dim command As SqlCommand = connection.CreateCommand
+            Try
+                Dim command As SqlCommand = connection.CreateCommand
 
-            command.CommandText = "EXEC sp_attach_single_file_db @dbname = @database, @physname = @path"
-            command.Parameters.AddWithValue("@database", database)
-            command.Parameters.AddWithValue("@path", dbpath)
-            command.ExecuteNonQuery()
-            connection.Close()
+                command.CommandText = "EXEC sp_attach_single_file_db @dbname = @database, @physname = @path"
+                command.Parameters.AddWithValue("@database", database)
+                command.Parameters.AddWithValue("@path", dbpath)
+                command.ExecuteNonQuery()
+            Finally
+                connection.Close()
+            End Try
         Else
             ' A network path shows a message and returns normally. Callers learn that nothing was
             ' attached only when a later command fails.
@@ -343,6 +346,7 @@ Public Class DatabaseEngine
         ' reports. The connection from the previous line is returned only when the log is found.
         If Not File.Exists(logFile) Then
 
+            connection.Close()
             CloseStudyDatabase(databaseName)
             Return OpenStudyDatabase(databaseFile)
         Else
@@ -418,7 +422,9 @@ Public Class DatabaseEngine
         ' in this class fail while any session still uses the database, so every close before them
         ' depends on this. The instance named here must match the service that CheckAndStartMsde
         ' and StopMsde control.
-        Dim connectionString As String = "Pooling=False;Integrated Security=SSPI;Persist Security Info=True;Initial Catalog=" + database + ";Data Source=" + Environment.MachineName + "\LTASserver;Application Name=LTAS.NET;Connect Timeout=60"
+        Dim builder As New SqlConnectionStringBuilder("Pooling=False;Integrated Security=SSPI;Persist Security Info=True;Data Source=" + Environment.MachineName + "\LTASserver;Application Name=LTAS.NET;Connect Timeout=60")
+        builder.InitialCatalog = database
+        Dim connectionString As String = builder.ConnectionString
 
         Dim Connection As SqlConnection = New SqlConnection(connectionString)
         Connection.Open()
