@@ -41,20 +41,23 @@ Public Class ExportPCForm
 		' item. Paths derive from the project file: "C:\d\test09.ltp" reads "C:\d\test09ob.dat"
 		' and writes "C:\d\test09ob.csv".
 		For Each lbTableItem In lbTable.CheckedItems
+			Try
 			Select Case lbTableItem
 				Case "Observed Deaths"
-					binreader = New BinaryReader(New FileStream(txtDatabaseDir.Text.Replace(".ltp", "ob.dat"), FileMode.Open))
-                    writer = New StreamWriter(txtDatabaseDir.Text.Replace(".ltp", "ob.csv"))
+					binreader = New BinaryReader(New FileStream(Replace(txtDatabaseDir.Text, ".ltp", "ob.dat", Compare:=CompareMethod.Text), FileMode.Open))
+                    writer = New StreamWriter(Replace(txtDatabaseDir.Text, ".ltp", "ob.csv", Compare:=CompareMethod.Text))
                     ConvertObservedDeaths(binreader, writer)
                 ' Any checked item other than "Observed Deaths" reads the person-years file.
                 Case Else
-					binreader = New BinaryReader(New FileStream(txtDatabaseDir.Text.Replace(".ltp", "py.dat"), FileMode.Open))
-                    writer = New StreamWriter(txtDatabaseDir.Text.Replace(".ltp", "py.csv"))
+					binreader = New BinaryReader(New FileStream(Replace(txtDatabaseDir.Text, ".ltp", "py.dat", Compare:=CompareMethod.Text), FileMode.Open))
+                    writer = New StreamWriter(Replace(txtDatabaseDir.Text, ".ltp", "py.csv", Compare:=CompareMethod.Text))
                     ConvertPersonYears(binreader, writer)
             End Select
+            Finally
             ' Closing the writer flushes the buffered CSV lines to disk.
-            binreader.Close()
-            writer.Close()
+            If Not binreader Is Nothing Then binreader.Close()
+            If Not writer Is Nothing Then writer.Close()
+            End Try
 		Next
 		MsgBox("Exporting complete!")
 	End Sub
