@@ -47,7 +47,7 @@ Public Class HistoryDelimitedForm
             Try
                 ' CInt rounds text such as "2.6" to 3.
                 duration = CInt(txtColumnHD.Text)
-            Catch ex As InvalidCastException
+            Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
                 MsgBox("Invalid column value.")
                 txtColumnHD.Focus()
                 Return
