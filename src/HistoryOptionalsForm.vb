@@ -49,7 +49,7 @@ Public Class HistoryOptionalsForm
             End If
             ' Column 5 is the Employment Status checkbox. hasStatus lets only the first checked
             ' row through.
-            If Me.gridAgents.Item(i, 5) = True Then
+            If Not Me.gridAgents.Item(i, 5) Is DBNull.Value AndAlso CBool(Me.gridAgents.Item(i, 5)) Then
                 If hasStatus Then
                     MsgBox("Too many Employment Status checkboxes checked." + vbCrLf + "Only one agent may include an employment status variable.")
                     Me.gridAgents.CurrentCell() = New DataGridCell(i, 5)
