@@ -33,7 +33,7 @@ Namespace Import
         Private mGapFills As Integer = 0
 
         ''' <summary>
-        ''' This is also true after the writer stops the import on an SQL error.
+        ''' This is also true after the writer stops the import on an SQL or other write error.
         ''' </summary>
         Public ReadOnly Property IsCanceled() As Boolean
             Get
@@ -147,8 +147,21 @@ Namespace Import
                         UpdateEliminationStats("Person")
                     End If
                 Catch ex As Exception
-                    transaction.Rollback()
+                    Dim otherFailure As FailedValidation = New FailedValidation
+                    otherFailure.BadData = queuedPerson.Id
+                    otherFailure.Fields = "?"
+                    otherFailure.Action = ValidationAction.Termination
+                    otherFailure.Message = ex.Message
+                    Try
+                        transaction.Rollback()
+                        GenerateException(queuedPerson.Id, "Person", otherFailure, studyConnection, Nothing, 0)
+                    Catch ex2 As Exception
+
+                    End Try
                     Console.Out.WriteLine(ex.Message)
+                    studyConnection.Close()
+                    mCancel = True
+                    Return
                 End Try
 
             End While
@@ -169,7 +182,7 @@ Namespace Import
 
         Public Function Execute(ByVal systemConnection As SqlConnection, ByVal studyConnection As SqlConnection, ByVal study As Study) As Boolean
 
-            mDatabaseQueue = New Queue(100)
+            mDatabaseQueue = Queue.Synchronized(New Queue(100))
             mStudyConnection = DatabaseEngine.OpenStudyConnection(studyConnection.Database)
             mDatabaseThread = New Thread(AddressOf DatabaseTask1)
             mDatabaseThread.Start()
@@ -190,9 +203,9 @@ Namespace Import
             Dim personId As String
             Dim outcomeId As String
             'files
-            Dim personsIn As StreamReader
-            Dim outcomesIn As StreamReader
-            Dim historiesIn As StreamReader
+            Dim personsIn As StreamReader = Nothing
+            Dim outcomesIn As StreamReader = Nothing
+            Dim historiesIn As StreamReader = Nothing
             ' transformers
             Dim personTransformers As Hashtable
             Dim outcomeTransformers As Hashtable
@@ -238,6 +251,7 @@ Namespace Import
             'compute counters for file
             info = New FileInfo(ImportOptions.FullyQualifyFile(study.ImportOptions.PersonFile))
             lineTotal = info.Length
+            Try
             'open files
             personsIn = New StreamReader(ImportOptions.FullyQualifyFile(study.ImportOptions.PersonFile))
             outcomesIn = New StreamReader(ImportOptions.FullyQualifyFile(study.ImportOptions.OutcomeFile))
@@ -460,10 +474,11 @@ Namespace Import
                             GenerateException(DirectCast(personTransformers.Item("ID"), DataTransformer).TransformedValue, "Outcome", validationFailure, studyConnection, Nothing, outcomeLineNo)
                             outcomeLine = outcomesIn.ReadLine
                             outcomeLineNo += 1
+                        Else
+                            ' A higher ID is left unread so it can be matched against a later person.
+                            Exit Do
                         End If
-                        ' The loop exits after at most one unmatched line is consumed. A higher ID
-                        ' is left unread so it can be matched against a later person.
-                        Exit Do
+                        Continue Do
                     End If
                     'outcome matches person - save the outcome id and process
                     lastOutcomePersonId = outcomeId
@@ -535,7 +550,7 @@ Namespace Import
                     historyFields = SplitLine(historyColumns, historyLine, mDelimiter)
                     Dim idColumn3 As ImportColumn = historyColumns.Item("PersonID")
 
-                    ' Unlike outcomes, blank and orphaned history lines fall through to the next
+                    ' As with outcomes, blank and orphaned history lines fall through to the next
                     ' read. Every one of them before the next higher ID is consumed while this
                     ' person is current.
                     If historyFields(idColumn3.Number - 1) <> personId Then
@@ -806,9 +821,6 @@ Namespace Import
             'final event
             RaiseEvent OnProgress("Person", (personLineNo + outcomeLineNo + historyLineNo) & " records processed", CInt(((lineLength * 100) / lineTotal)))
 
-            ' Save the import stats
-            SaveImportStats(studyConnection)
-
             'close files
             personsIn.Close()
             outcomesIn.Close()
@@ -820,8 +832,19 @@ Namespace Import
                 RaiseEvent OnProgress("Person", "Finalizing database operations ...", 100)
 
             End While
+            mDatabaseThread.Join()
+
+            ' Save the import stats
+            SaveImportStats(studyConnection)
             'signal return value
             Return mResult
+            Catch
+                mCancel = True
+                If Not personsIn Is Nothing Then personsIn.Close()
+                If Not outcomesIn Is Nothing Then outcomesIn.Close()
+                If Not historiesIn Is Nothing Then historiesIn.Close()
+                Throw
+            End Try
         End Function
 
         ''' <summary>
@@ -991,9 +1014,11 @@ Namespace Import
             Dim key As String = mVitalStatusText & ":" & mGenderText & ":" & mRaceText & ":" & inFile
             ' A missing key reads as Nothing, and CInt turns that into 0, so the first update
             ' starts the count.
-            Dim value As Integer = CInt(mEliminationStats(key))
-            value = value + count
-            mEliminationStats(key) = value
+            SyncLock mEliminationStats
+                Dim value As Integer = CInt(mEliminationStats(key))
+                value = value + count
+                mEliminationStats(key) = value
+            End SyncLock
         End Sub
         Public ReadOnly Property TotalStats() As Hashtable
             Get

@@ -73,6 +73,27 @@ Namespace Tests.Jobs
             AssertImported()
         End Sub
 
+        ''' <summary>
+        ''' Without persons 11 and 12, person 13 is read when the orphan outcome of person 10 comes
+        ''' next: the orphan is rejected and 13's own outcome still matches 13.
+        ''' </summary>
+        <Test()> Public Sub OutcomeAfterOrphanLine()
+            Dim persons As String = Path.GetTempFileName()
+            File.WriteAllLines(persons, Array.FindAll(File.ReadAllLines(DataPath("Cohort\Person.txt")), _
+                Function(line) Not line.StartsWith("000000011") And Not line.StartsWith("000000012")))
+            mStudy.ImportOptions.PersonFile = persons
+            Try
+                Assert.IsTrue(Import())
+                Dim rejected As DataRowCollection = Rows("SELECT BadData FROM Exceptions WHERE InFile = 'Outcome' AND Message = 'No matching person'")
+                Assert.AreEqual("000000010", rejected(0)(0))
+                Assert.AreEqual(1, rejected.Count)
+            Finally
+                mStudy.ImportOptions.PersonFile = DataPath("Cohort\Person.txt")
+                Import()
+                File.Delete(persons)
+            End Try
+        End Sub
+
         ''' <summary>Each rejected, warned, redeemed and excluded record, in the order written.</summary>
         <Test()> Public Sub RejectedAndWarnedRecords()
             Dim d As Func(Of Integer, Integer, Integer, String) = Function(y, m, day) New Date(y, m, day).ToShortDateString()
