@@ -799,15 +799,15 @@ Public Class ImportWizard
 							' columns before the mapped field, matching the columns built above.
 							While fields(idy).Number > (curColNum + 1)
 								curColNum += 1
-								newrow(curColNum - 1) = buff(curColNum - 1)
+								If curColNum - 1 < buff.Length Then newrow(curColNum - 1) = buff(curColNum - 1)
 							End While
-							newrow(fields(idy).Number - 1) = buff(fields(idy).Number - 1)
+							If fields(idy).Number - 1 < buff.Length Then newrow(fields(idy).Number - 1) = buff(fields(idy).Number - 1)
 						End If
 					End If
 				Next
 
 				' Fields after the last mapped one go into the trailing placeholder columns.
-				While curColNum < buff.Length
+				While curColNum < buff.Length AndAlso curColNum < table.Columns.Count
 					newrow(curColNum) = buff(curColNum)
 					curColNum += 1
 				End While
@@ -819,6 +819,7 @@ Public Class ImportWizard
 			End If
 			textLine = sr.ReadLine()
 		Next
+		sr.Close()
 
 		grid.DataSource = table
 
@@ -885,7 +886,7 @@ Public Class ImportWizard
         ' Rows with a blank name are skipped. Ids are renumbered 1..n in row order on every save,
         ' so rows "A", "", "B" get ids 1 and 2.
         For Each row In table.Rows
-            If row("Name") <> "" Then
+            If Not row("Name") Is DBNull.Value AndAlso row("Name") <> "" Then
                 agentItem = New Agent
                 agentItem.Name = row("Name")
                 agentItem.StratifyLevel = row("Level")
