@@ -25,6 +25,7 @@ Public Class AgentCollection
         Dim reader As SqlDataReader = command.ExecuteReader
         Dim observedExpected As Agent
 
+        Try
         While reader.Read
 
             observedExpected = New Agent(reader)
@@ -33,8 +34,9 @@ Public Class AgentCollection
             Add(observedExpected.Id, observedExpected)
 
         End While
-
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
         reader = Nothing
         command = Nothing
 
