@@ -30,16 +30,19 @@ Namespace Objects
             command.CommandType = CommandType.Text
 
             reader = command.ExecuteReader()
+            Try
 
             While reader.Read()
 
                 Dim period As New CalendarPeriod(reader)
-                ' A duplicate CalPdID makes SortedList.Add throw, leaving the reader open.
+                ' A duplicate CalPdID makes SortedList.Add throw; the reader is still closed.
                 Add(period.Id, period)
 
             End While
 
+            Finally
             reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
 
@@ -69,17 +72,20 @@ Namespace Objects
 
             'date falls outside the date range of the calendar periods, so find out if it is
             'before the first or after the last calendar period and use that value
-            cp = CType(GetByIndex(Count - 1), CalendarPeriod)
+            Dim oldest As CalendarPeriod = CType(GetByIndex(0), CalendarPeriod)
+            Dim latest As CalendarPeriod = oldest
+            For Each cp In Values
+                If (cp.BeginDate < oldest.BeginDate) Then oldest = cp
+                If (cp.EndDate > latest.EndDate) Then latest = cp
+            Next
 
-            If (referenceDate > cp.EndDate) Then
-                Return (cp.Id)
+            If (referenceDate > latest.EndDate) Then
+                Return (latest.Id)
             End If
 
-            ' A date after the last EndDate returns the last Id. Any other unmatched date,
-            ' including one before the first BeginDate, falls through to the first Id.
-            cp = CType(GetByIndex(0), CalendarPeriod)
-
-            Return (cp.Id)
+            ' A date after the latest EndDate returns the most recent period's Id. Any other unmatched
+            ' date, including one before the earliest BeginDate, falls through to the oldest period's Id.
+            Return (oldest.Id)
 
         End Function
 
