@@ -49,6 +49,7 @@ Namespace Objects
 
             reader = command.ExecuteReader()
 
+            Try
             While reader.Read
 
                 index += 1
@@ -59,7 +60,7 @@ Namespace Objects
                 ' order changes.
                 cause.Id = index
                 Add(cause.Id, cause)
-                ' The first cause whose Major equals this ParentMajor becomes the parent. The
+                ' The first major cause whose Major equals this ParentMajor becomes the parent. The
                 ' search includes the cause just added. If nothing matches, ParentId stays 0.
                 For i = 1 To Count
                     Dim mhm As Cause
@@ -67,15 +68,16 @@ Namespace Objects
                     'get parent major id(sortedListindex)
                     mhm = CType(Me.Item(i), Cause)
 
-                    If mhm.Major = cause.ParentMajor Then
+                    If mhm.Minor = -1 AndAlso mhm.Major = cause.ParentMajor Then
                         cause.ParentId = i
                         Exit For
                     End If
                 Next i
 
             End While
-
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
 
