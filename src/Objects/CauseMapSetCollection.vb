@@ -14,11 +14,14 @@ Public Class CauseMapSetCollection
       cmd.CommandType = CommandType.Text
       Dim reader As SqlClient.SqlDataReader = cmd.ExecuteReader()
       Dim causeMapSet As CauseMapSet
-      Do While reader.Read()
-         causeMapSet = New CauseMapSet(reader)
-         Add(causeMapSet.Name.ToLower(), causeMapSet)
-      Loop
-      reader.Close()
+      Try
+         Do While reader.Read()
+            causeMapSet = New CauseMapSet(reader)
+            Add(causeMapSet.Name.ToLower(), causeMapSet)
+         Loop
+      Finally
+         reader.Close()
+      End Try
       reader = Nothing
       cmd = Nothing
    End Sub
