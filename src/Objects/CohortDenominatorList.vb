@@ -32,6 +32,7 @@ Public Class CohortDenominatorList
       cmd.CommandType = CommandType.Text
 
       Dim reader As SqlDataReader = cmd.ExecuteReader()
+      Try
       Dim obj As CohortDenominator
       Dim xml As String
 
@@ -46,7 +47,9 @@ Public Class CohortDenominatorList
       writer.WriteLine("")
       writer.WriteLine("</CohortDenominatorList>")
 
+      Finally
       reader.Close()
+      End Try
       reader = Nothing
       cmd = Nothing
    End Sub
@@ -68,6 +71,7 @@ Public Class CohortDenominatorList
       cmd.CommandType = CommandType.Text
 
       Dim reader As SqlDataReader = cmd.ExecuteReader()
+      Try
       Dim i As Integer
       ' With the eight selected columns this writes columns 0 to 4, id through calendar period.
       ' The two group ids and Denom are replaced by the stratifier columns and Person Days.
@@ -125,7 +129,9 @@ Public Class CohortDenominatorList
          writer.Write(vbCrLf)
       End While
 
+      Finally
       reader.Close()
+      End Try
       reader = Nothing
       cmd = Nothing
    End Sub
@@ -149,13 +155,16 @@ Public Class CohortDenominatorList
       cmd.CommandType = CommandType.Text
 
       Dim reader As SqlDataReader = cmd.ExecuteReader()
+      Try
       Dim obj As CohortDenominator
       While (reader.Read())
          obj = New CohortDenominator(reader, temporalStratifiers, temporalCategories, fixedStratifiers, fixedCategories)
          Me.Add(obj)
       End While
 
+      Finally
       reader.Close()
+      End Try
       reader = Nothing
       cmd = Nothing
    End Sub
