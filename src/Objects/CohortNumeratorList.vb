@@ -61,6 +61,7 @@ Namespace Objects
       Dim reader As SqlDataReader = command.ExecuteReader
 
       ' process datareader
+      Try
       writer.Write("<CohortNumeratorList>")
       While reader.Read
         Dim cohortNumerator As New CohortNumerator(reader, temporalStratifiers, _
@@ -76,7 +77,9 @@ Namespace Objects
       writer.WriteLine("</CohortNumeratorList>")
 
       ' clean up
-      reader.Close()
+      Finally
+        reader.Close()
+      End Try
       reader = Nothing
       command = Nothing
 
@@ -128,6 +131,7 @@ Namespace Objects
       ' execute reader
       Dim reader As SqlDataReader = command.ExecuteReader
 
+      Try
       ' create header row
       Dim i As Integer
 
@@ -207,7 +211,9 @@ Namespace Objects
       End While
 
       ' clean up
-      reader.Close()
+      Finally
+        reader.Close()
+      End Try
       reader = Nothing
       command = Nothing
 
@@ -248,6 +254,7 @@ Namespace Objects
       Dim reader As SqlDataReader = command.ExecuteReader
 
       ' process datareader
+      Try
       While reader.Read
         Dim cohortNumerator As New CohortNumerator(reader, temporalStratifiers, _
             temporalCategories, fixedStratifiers, fixedCategories)
@@ -256,7 +263,9 @@ Namespace Objects
       End While
 
       ' clean up
-      reader.Close()
+      Finally
+        reader.Close()
+      End Try
       reader = Nothing
       command = Nothing
 
