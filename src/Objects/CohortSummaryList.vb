@@ -169,13 +169,13 @@ Namespace Objects
           writer.Write(",")
           writer.Write(cohortSummary.MinorCause)
           writer.Write(",")
-          writer.Write(cohortSummary.Expected)
+          writer.Write(Convert.ToString(cohortSummary.Expected, CultureInfo.InvariantCulture))
           writer.Write(",")
-          writer.Write(cohortSummary.Observations)
+          writer.Write(Convert.ToString(cohortSummary.Observations, CultureInfo.InvariantCulture))
           writer.Write(",")
-          writer.Write(cohortSummary.PersonDays)
+          writer.Write(Convert.ToString(cohortSummary.PersonDays, CultureInfo.InvariantCulture))
           writer.Write(",")
-          writer.Write(cohortSummary.Rate)
+          writer.Write(Convert.ToString(cohortSummary.Rate, CultureInfo.InvariantCulture))
 
           writer.Write(ControlChars.CrLf)
 
@@ -192,8 +192,8 @@ Namespace Objects
     Private Shared Function QuoteName(name As String) As String
       ' Null or empty names are returned unbracketed.
       If String.IsNullOrEmpty(name) Then Return name
-      ' A name already in brackets is kept as given, e.g. "[Rates]".
-      If name.StartsWith("[") AndAlso name.EndsWith("]") Then Return name
+      ' A name already in brackets, with any inner closing bracket doubled, is kept as given, e.g. "[Rates]".
+      If name.StartsWith("[") AndAlso name.EndsWith("]") AndAlso Not name.Substring(1, name.Length - 2).Replace("]]", "").Contains("]") Then Return name
       ' A closing bracket is doubled so it stays inside the identifier: a]b becomes [a]]b].
       Return "[" & name.Replace("]", "]]") & "]"
     End Function
