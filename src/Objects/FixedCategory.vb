@@ -154,14 +154,16 @@ Public Class FixedCategoryCollection
         command.CommandType = CommandType.Text
 
         Dim reader As SqlDataReader = command.ExecuteReader()
-        Do While reader.Read
-            Dim category As FixedCategory = New FixedCategory(reader)
-            ' Key is "stratifier:value", e.g. stratifier 5 and value "A" give "5:A". Keys sort as
-            ' text, so "10:…" precedes "2:…". A duplicate key makes Add throw.
-            Me.Add(CStr(category.StratifierId) & ":" & category.Description, category)
-        Loop
-
-        reader.Close()
+        Try
+            Do While reader.Read
+                Dim category As FixedCategory = New FixedCategory(reader)
+                ' Key is "stratifier:value", e.g. stratifier 5 and value "A" give "5:A". Keys sort as
+                ' text, so "10:…" precedes "2:…". A duplicate key makes Add throw.
+                Me.Add(CStr(category.StratifierId) & ":" & category.Description, category)
+            Loop
+        Finally
+            reader.Close()
+        End Try
         reader = Nothing
 
 
