@@ -215,15 +215,18 @@ Namespace Objects
             ' keys are 1, 2 and 3. A new value "AA" would move B and C to 3 and 4. No rows gives
             ' an empty table.
             Dim key As Integer = 1
-            While reader.Read
-                Dim category As New FixedCategory
-                category.StratifierId = mId
-                category.Description = reader.GetString(0)
-                category.Id = key
-                categories.Add(key, category)
-                key += 1
-            End While
-            reader.Close()
+            Try
+                While reader.Read
+                    Dim category As New FixedCategory
+                    category.StratifierId = mId
+                    category.Description = reader.GetString(0)
+                    category.Id = key
+                    categories.Add(key, category)
+                    key += 1
+                End While
+            Finally
+                reader.Close()
+            End Try
             Return categories
         End Function
 
