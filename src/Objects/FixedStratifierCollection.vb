@@ -22,13 +22,16 @@ Namespace Objects
                 & "Stratify FROM FixedStratifier ORDER BY StratifierID"
             command.CommandType = CommandType.Text
             Dim reader As SqlClient.SqlDataReader = command.ExecuteReader
+            Try
             While reader.Read
                 Dim fs As FixedStratifier = New FixedStratifier(reader)
                 ' SortedList.Add throws on a duplicate key. A repeated StratifierID ends the load,
                 ' and the rows added before it stay in the list.
                 Me.Add(fs.Id, fs)
             End While
+            Finally
             reader.Close()
+            End Try
             reader = Nothing : command = Nothing
         End Sub
 
