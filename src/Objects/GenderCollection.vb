@@ -22,13 +22,16 @@ Namespace Objects
                 & "FROM GenderCategory ORDER BY GenCatID"
             command.CommandType = CommandType.Text
             Dim reader As SqlClient.SqlDataReader = command.ExecuteReader
-            While reader.Read
-                Dim gc As Gender = New Gender(reader)
-                ' A duplicate GenCatID makes SortedList.Add throw and ends the load. The rows
-                ' added before it stay in the list.
-                Me.Add(gc.Id, gc)
-            End While
-            reader.Close()
+            Try
+                While reader.Read
+                    Dim gc As Gender = New Gender(reader)
+                    ' A duplicate GenCatID makes SortedList.Add throw and ends the load. The rows
+                    ' added before it stay in the list.
+                    Me.Add(gc.Id, gc)
+                End While
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing : command = Nothing
         End Sub
 
