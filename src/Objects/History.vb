@@ -254,11 +254,12 @@ Namespace Objects
                 'Insert the agent
                 currentAgent.Id = agentKey
                 Try
-                    ' A SqlException from the agent insert is only written to the console. The
-                    ' agent's stratifiers are still created and inserted with its id.
+                    ' A SqlException from the agent insert is written to the console and then
+                    ' passed on to the caller, so no stratifiers are inserted for that agent.
                     currentAgent.Insert(cmdAgentInsert)
                 Catch ex As SqlException
                     Console.WriteLine(ex.Message)
+                    Throw
                 End Try
 
                 ' Each enabled flag adds one stratifier with its own type code. All of them share
