@@ -30,6 +30,7 @@ Namespace Objects
             ' The column order matches HistoryStratifier.Load: HistoryID, StratifierID,
             ' DoubleValue, StringValue.
             Dim reader As SqlDataReader = command.ExecuteReader()
+            Try
             writer.Write("<HistoryStratifierList>")
             Do While reader.Read()
                 Dim compositeStratifier As New HistoryStratifier(reader)
@@ -40,7 +41,9 @@ Namespace Objects
             Loop
             writer.WriteLine("")
             writer.WriteLine("</HistoryStratifierList>")
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing : command = Nothing
         End Sub
 
