@@ -17,11 +17,14 @@ Public Class IcdRevisionCollection
     command.CommandText = "SELECT ICDRevisionID, Description, BeginDate, EndDate FROM ICDRevision ORDER BY ICDRevisionID"
     command.CommandType = CommandType.Text
     Dim reader As SqlDataReader = command.ExecuteReader
-    Do While reader.Read
-      Dim revision As New IcdRevision(reader)
-      Add(revision.Id, revision)
-    Loop
-    reader.Close()
+    Try
+      Do While reader.Read
+        Dim revision As New IcdRevision(reader)
+        Add(revision.Id, revision)
+      Loop
+    Finally
+      reader.Close()
+    End Try
     reader = Nothing
     command = Nothing
   End Sub
