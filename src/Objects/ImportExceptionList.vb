@@ -20,6 +20,7 @@ Public Class ImportExceptionList
 		command.CommandText = "SELECT PersonID,InFile,Gender,Race,VitalStatus,Message,Fields,Line,BadData,[Action] FROM Exceptions ORDER BY ExceptionID"
 		command.CommandType = CommandType.Text
 		Dim reader As SqlDataReader = command.ExecuteReader
+		Try
 
 		writer.Write("<ImportExceptionList>")
 		While reader.Read
@@ -31,7 +32,9 @@ Public Class ImportExceptionList
 		End While
 		writer.WriteLine("")
 		writer.WriteLine("</ImportExceptionList>")
+		Finally
 		reader.Close()
+		End Try
 		reader = Nothing
 		command = Nothing
 	End Sub
@@ -50,6 +53,7 @@ Public Class ImportExceptionList
 		command.CommandText = "SELECT PersonID,InFile,Gender,Race,VitalStatus,Message,Fields,Line,BadData,[Action] FROM Exceptions ORDER BY ExceptionID"
 		command.CommandType = CommandType.Text
 		Dim reader As SqlDataReader = command.ExecuteReader
+		Try
 
 		For i As Integer = 0 To reader.FieldCount - 1
 			If i > 0 Then writer.Write(",")
@@ -60,14 +64,16 @@ Public Class ImportExceptionList
 			For i As Integer = 0 To reader.FieldCount - 1
 				If i > 0 Then writer.Write(",")
 				If reader.GetFieldType(i) Is GetType(String) Then
-					writer.Write(ControlChars.Quote & reader.GetString(i) & ControlChars.Quote)
+					writer.Write(ControlChars.Quote & reader.GetString(i).Replace("""", """""") & ControlChars.Quote)
 				Else
 					writer.Write(reader.GetValue(i))
 				End If
 			Next
 			writer.Write(vbCrLf)
 		End While
+		Finally
 		reader.Close()
+		End Try
 		reader = Nothing
 		command = Nothing
 	End Sub
