@@ -1050,11 +1050,12 @@ Namespace Objects
             Dim serializer As New XmlSerializer(Me.GetType())
             Dim writer As New StringWriter
             Try
-                ' Errors are written to the console and not rethrown. The caller receives whatever
-                ' text the writer holds and never sees an exception.
+                ' Errors are written to the console and not rethrown. The caller receives an empty
+                ' string on failure and never sees an exception.
                 serializer.Serialize(writer, Me)
             Catch e As Exception
                 Console.WriteLine(e.Message)
+                Return ""
             End Try
             Return writer.ToString()
 
@@ -1197,12 +1198,15 @@ Namespace Objects
             ' When no row is found, a bare object is returned, not SystemDefaults, and its lists
             ' are empty and its flags are False.
             o = New ImportOptions
+            Try
             If reader.Read Then
                 o = Load(reader)
                 ' Set only when a row was found, so a bare object has no database name.
                 o.mDatabaseName = Connection.Database
             End If
+            Finally
             reader.Close()
+            End Try
 
             Return o
 
