@@ -25,6 +25,7 @@ Namespace Objects
                 " ORDER BY P.PersonID"
             Dim command As New SqlCommand(sql, connection)
             Dim reader As SqlDataReader = command.ExecuteReader()
+            Try
             writer.WriteLine("<ObservedDeath>")
             While reader.Read()
                 ' Nothing catches a failed period lookup here, unlike in ExportCsv, so any
@@ -35,7 +36,7 @@ Namespace Objects
                 Dim age As Age = CType(study.AgeCategories(study.AgeCategories.Lookup(reader.GetDateTime(5), reader.GetDateTime(6))), Age)
                 writer.WriteLine("<Person>")
                 writer.WriteLine("<Id>" & reader.GetString(0) & "</Id>")
-                writer.WriteLine("<Name>" & reader.GetString(1) & "</Name>")
+                writer.WriteLine("<Name>" & System.Security.SecurityElement.Escape(reader.GetString(1)) & "</Name>")
                 writer.WriteLine("<Cause>" & reader.GetInt32(4).ToString() & "</Cause>")
                 ' GenCatID and RaceCatID index the study's category collections directly.
                 writer.WriteLine("<Gender>" & CType(study.GenderCategories(reader.GetInt32(2)), Gender).Description & "</Gender>")
@@ -47,7 +48,9 @@ Namespace Objects
                 writer.WriteLine("</Person>")
             End While
             writer.WriteLine("</ObservedDeath>")
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
@@ -64,6 +67,7 @@ Namespace Objects
                 " ORDER BY P.PersonID"
             Dim command As New SqlCommand(sql, connection)
             Dim reader As SqlDataReader = command.ExecuteReader()
+            Try
             ' Header order must match the Write sequence below. Cause is written third although it
             ' is column 4 of the query.
             writer.WriteLine("PersonId,Name,Cause,Gender,Race,Age,Calendar Period")
@@ -78,7 +82,7 @@ Namespace Objects
                 Dim age As Age = CType(study.AgeCategories(study.AgeCategories.Lookup(reader.GetDateTime(5), reader.GetDateTime(6))), Age)
                 writer.Write(reader.GetString(0))
                 writer.Write(",")
-                writer.Write(reader.GetString(1))
+                writer.Write(QuoteCsv(reader.GetString(1)))
                 writer.Write(",")
                 writer.Write(reader.GetInt32(4).ToString())
                 writer.Write(",")
@@ -98,9 +102,16 @@ Namespace Objects
                 ' setting.
                 writer.Write(ControlChars.CrLf)
             End While
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
+
+        Friend Shared Function QuoteCsv(ByVal value As String) As String
+            If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
+            Return """" & value.Replace("""", """""") & """"
+        End Function
     End Class
 End Namespace
