@@ -26,6 +26,7 @@ Namespace Objects
                 " ORDER BY P.PersonID"
             Dim command As New SqlCommand(sql, connection)
             Dim reader As SqlDataReader = command.ExecuteReader()
+            Try
             writer.WriteLine("<ObservedDeath>")
             While reader.Read()
                 ' No exception from the period lookup is caught here, so one unmatched occurrence
@@ -36,7 +37,7 @@ Namespace Objects
                 Dim age As Age = CType(study.AgeCategories(study.AgeCategories.Lookup(reader.GetDateTime(5), reader.GetDateTime(6))), Age)
                 writer.WriteLine("<Person>")
                 writer.WriteLine("<Id>" & reader.GetString(0) & "</Id>")
-                writer.WriteLine("<Name>" & reader.GetString(1) & "</Name>")
+                writer.WriteLine("<Name>" & System.Security.SecurityElement.Escape(reader.GetString(1)) & "</Name>")
                 writer.WriteLine("<Cause>" & reader.GetInt32(4).ToString() & "</Cause>")
                 writer.WriteLine("<Gender>" & CType(study.GenderCategories(reader.GetInt32(2)), Gender).Description & "</Gender>")
                 writer.WriteLine("<Race>" & CType(study.RaceCategories(reader.GetInt32(3)), Race).Description & "</Race>")
@@ -46,7 +47,9 @@ Namespace Objects
                 writer.WriteLine("</Person>")
             End While
             writer.WriteLine("</ObservedDeath>")
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
@@ -63,6 +66,7 @@ Namespace Objects
                 " ORDER BY P.PersonID"
             Dim command As New SqlCommand(sql, connection)
             Dim reader As SqlDataReader = command.ExecuteReader()
+            Try
             ' Keep this header in step with the Write sequence below. Cause comes third although
             ' it is query column 4.
             writer.WriteLine("PersonId,Name,Cause,Gender,Race,Age,Calendar Period")
@@ -77,7 +81,7 @@ Namespace Objects
                 Dim age As Age = CType(study.AgeCategories(study.AgeCategories.Lookup(reader.GetDateTime(5), reader.GetDateTime(6))), Age)
                 writer.Write(reader.GetString(0))
                 writer.Write(",")
-                writer.Write(reader.GetString(1))
+                writer.Write(ObservedDeathList.QuoteCsv(reader.GetString(1)))
                 writer.Write(",")
                 writer.Write(reader.GetInt32(4).ToString())
                 writer.Write(",")
@@ -96,7 +100,9 @@ Namespace Objects
                 ' CrLf is written explicitly, independent of the writer's NewLine.
                 writer.Write(ControlChars.CrLf)
             End While
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
