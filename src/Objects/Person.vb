@@ -583,7 +583,7 @@ Namespace Objects
 
                 Dim accepted As Boolean = False
                 For Each history As History In mHistories
-                    If history.BeginDate >= beginDate And history.BeginDate <= dlo Then
+                    If history.BeginDate <= dlo And history.EndDate >= beginDate Then
                         accepted = True
                         Exit For
                     End If
@@ -661,7 +661,7 @@ Namespace Objects
                 If earliestDeath < LastObservationDate Then
 
                     For Each failedValidation As History In mHistories
-                        If failedValidation.EndDate <= LastObservationDate And failedValidation.EndDate > earliestDeath Then
+                        If failedValidation.EndDate <= LastObservationDate And failedValidation.EndDate > earliestDeath And failedValidation.BeginDate <= earliestDeath Then
                             failedValidation.EndDate = earliestDeath
                         End If
                     Next
