@@ -15,6 +15,7 @@ Namespace Objects
             command.CommandType = CommandType.Text
 
             Dim reader As SqlClient.SqlDataReader = command.ExecuteReader()
+            Try
 
             writer.Write("<PersonList>")
             While reader.Read()
@@ -28,7 +29,9 @@ Namespace Objects
             writer.WriteLine("")
             writer.WriteLine("</PersonList>")
 
+            Finally
             reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
