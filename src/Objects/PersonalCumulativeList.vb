@@ -95,6 +95,7 @@ Namespace Objects
             command.CommandTimeout = 120
 
             Dim reader As SqlClient.SqlDataReader = command.ExecuteReader()
+            Try
             writer.WriteLine("<PersonalCumulative>")
             Dim previousId As String = ""
 
@@ -114,7 +115,7 @@ Namespace Objects
 
                     writer.WriteLine("<Person>")
                     writer.WriteLine("<ID>" & personId & "</ID>")
-                    writer.WriteLine("<Name>" & personName & "</Name>")
+                    writer.WriteLine("<Name>" & System.Security.SecurityElement.Escape(personName) & "</Name>")
 
                 End If
                 previousId = personId
@@ -125,7 +126,7 @@ Namespace Objects
                 Dim stratifierName As String = reader.GetString(4)
 
                 writer.WriteLine("<Stratifier>")
-                writer.WriteLine("<Name>" & stratifierName & "</Name>")
+                writer.WriteLine("<Name>" & System.Security.SecurityElement.Escape(stratifierName) & "</Name>")
                 writer.WriteLine("<Dose>" & dose & "</Dose>")
                 writer.WriteLine("</Stratifier>")
 
@@ -138,7 +139,9 @@ Namespace Objects
             End If
             writer.WriteLine("</PersonalCumulative>")
 
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
@@ -166,6 +169,7 @@ Namespace Objects
             command.CommandTimeout = 120
 
             Dim reader As SqlClient.SqlDataReader = command.ExecuteReader()
+            Try
 
             'Write out the headers
             writer.Write("PersonId,Name")
@@ -200,13 +204,13 @@ Namespace Objects
                         ' nothing carries over to the next person.
                         For i As Integer = 0 To StratifierList.Count - 1
                             writer.Write(",")
-                            writer.Write(StratifierList.GetByIndex(i))
+                            writer.Write(Convert.ToString(StratifierList.GetByIndex(i), Globalization.CultureInfo.InvariantCulture))
                             StratifierList.SetByIndex(i, 0.0)
                         Next
                         writer.Write(vbNewLine)
                     End If
                     writer.Write("""" & personId & """,")
-                    writer.Write("""" & personName & """")
+                    writer.Write("""" & personName.Replace("""", """""") & """")
                 End If
                 previousId = personId
 
@@ -221,12 +225,14 @@ Namespace Objects
             If previousId <> "" Then
                 For i As Integer = 0 To StratifierList.Count - 1
                     writer.Write(",")
-                    writer.Write(StratifierList.GetByIndex(i))
+                    writer.Write(Convert.ToString(StratifierList.GetByIndex(i), Globalization.CultureInfo.InvariantCulture))
                     StratifierList.SetByIndex(i, 0.0)
                 Next
                 writer.Write(vbNewLine)
             End If
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
             reader = Nothing
             command = Nothing
         End Sub
