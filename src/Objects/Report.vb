@@ -371,11 +371,14 @@ Public Class Report
         ' When no row is found, an empty Report is returned: Name is Nothing and
         ' ConfidenceInterval is "1".
         Dim Result As New Report
-        If Reader.Read = True Then
-            Result = Report.Load(Reader)
-        End If
-        ' The reader must be closed before the connection runs another command.
-        Reader.Close()
+        Try
+            If Reader.Read = True Then
+                Result = Report.Load(Reader)
+            End If
+        Finally
+            ' The reader must be closed before the connection runs another command.
+            Reader.Close()
+        End Try
         Return Result
     End Function
 
