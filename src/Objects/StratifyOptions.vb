@@ -434,10 +434,13 @@ Namespace Objects
             options = New StratifyOptions
             ' When no stored row exists, the caller gets a new StratifyOptions with default
             ' settings rather than Nothing.
-            If reader.Read() Then
-                options = Load(reader)
-            End If
-            reader.Close()
+            Try
+                If reader.Read() Then
+                    options = Load(reader)
+                End If
+            Finally
+                reader.Close()
+            End Try
             Return options
         End Function
 
