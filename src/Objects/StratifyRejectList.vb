@@ -107,7 +107,7 @@ Public Class StratifyRejectList
                     writer.Write(",")
                 End If
                 If (reader.GetFieldType(j) Is GetType(System.String)) Then
-                    writer.Write(ControlChars.Quote & reader.GetString(j) & ControlChars.Quote)
+                    writer.Write(ControlChars.Quote & reader.GetString(j).Replace("""", """""") & ControlChars.Quote)
                 Else
                     ' Non-string values go through TextWriter.Write(Object), so dates and numbers
                     ' follow the writer's culture format.
