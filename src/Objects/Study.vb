@@ -115,7 +115,7 @@ Public Class Study
   Public Property AnalyzeReports() As ArrayList
     Get
       If mAnalyzeReports Is Nothing Then
-        mAnalyzeReports = New ArrayList
+        Dim LoadedReports As New ArrayList
         Dim Connection As SqlConnection = Nothing
         Try
           Connection = Database.DatabaseEngine.OpenStudyConnection(mDatabaseName)
@@ -124,8 +124,9 @@ Public Class Study
           Dim ReportName As String
           For Each ReportName In Reports
             Dim Report As Report = Objects.Report.Load(Connection, ReportName)
-            mAnalyzeReports.Add(Report)
+            LoadedReports.Add(Report)
           Next
+          mAnalyzeReports = LoadedReports
         Finally
           If Not Connection Is Nothing Then
             Connection.Close()
@@ -286,6 +287,14 @@ Public Class Study
           mRaceCategories.Load(RateSetConnection)
         Catch ex As SqlException
           mRateSet = Nothing
+          mImportOptions.Completed = False
+          mStratifyOptions.Completed = False
+          mFirstRateAge = New Age
+          mFirstRatePeriod = New CalendarPeriod
+          mAgeCategories = New AgeCollection
+          mGenderCategories = New GenderCollection
+          mRaceCategories = New RaceCollection
+          mCalendarPeriods = New CalendarPeriodCollection
         End Try
       End If
     Finally
