@@ -165,13 +165,16 @@ Namespace Objects
     Dim Result As SystemOptions
     Dim Reader As SqlDataReader
     Reader = Command.ExecuteReader
-    ' A user with no saved row gets default settings rather than an error.
-    If Reader.Read Then
-      Result = Load(Reader)
-    Else
-      Result = New SystemOptions
-    End If
-    Reader.Close()
+    Try
+      ' A user with no saved row gets default settings rather than an error.
+      If Reader.Read Then
+        Result = Load(Reader)
+      Else
+        Result = New SystemOptions
+      End If
+    Finally
+      Reader.Close()
+    End Try
     Return Result
   End Function
 
