@@ -15,13 +15,16 @@ Namespace Objects
       command.CommandType = CommandType.Text
       Dim reader As SqlClient.SqlDataReader
       reader = command.ExecuteReader()
-      While reader.Read
-        Dim category As New TemporalCategory(reader)
-        Me.Add(category.Id, category)
-      End While
-      reader.Close()
-      reader = Nothing
-      command = Nothing
+      Try
+        While reader.Read
+          Dim category As New TemporalCategory(reader)
+          Me.Add(category.Id, category)
+        End While
+      Finally
+        reader.Close()
+        reader = Nothing
+        command = Nothing
+      End Try
     End Sub
 
     Public Sub Load(ByVal connection As SqlClient.SqlConnection, ByVal stratifierId As Integer)
