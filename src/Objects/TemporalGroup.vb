@@ -82,7 +82,7 @@ Public Class TemporalGroup
       Throw New ArgumentNullException("reader")
     End If
     ' Columns are read in the order GroupID, StratifierID, CategoryID.
-    mId = reader.GetInt32(0)
+    mId = reader.GetInt64(0)
     mStratifierId = reader.GetInt32(1)
     mCategoryId = reader.GetInt32(2)
   End Sub

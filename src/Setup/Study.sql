@@ -128,9 +128,8 @@ CREATE TABLE TemporalCategory (
     CategoryText varchar(15)
 );
 
--- GroupID is read as int here (TemporalGroup.Load), unlike the bigint group ids elsewhere.
 CREATE TABLE TemporalGroup (
-    GroupID int,
+    GroupID bigint,
     StratifierID int,
     CategoryID int
 );
