@@ -347,12 +347,12 @@ Namespace Objects
       command.Parameters("@Description").Value = mDescription
       command.Parameters("@Stratify").Value = mStratify
       command.Parameters("@Units").Value = mUnits
-      ' A SqlException is written to the console and not rethrown, so the call returns normally
-      ' after a failed insert.
+      ' A SqlException is written to the console and then rethrown to the caller.
       Try
         command.ExecuteNonQuery()
       Catch ex As SqlException
         Console.WriteLine(ex.Message)
+        Throw
       End Try
     End Sub
     Public Sub Update(ByVal command As SqlCommand)
@@ -367,12 +367,13 @@ Namespace Objects
       command.Parameters("@Description").Value = mDescription
       command.Parameters("@Stratify").Value = mStratify
       command.Parameters("@Units").Value = mUnits
-      ' As in Insert, SQL errors are only written to the console. An Id with no matching row
+      ' As in Insert, SQL errors are written to the console and rethrown. An Id with no matching row
       ' updates nothing and raises no error.
       Try
         command.ExecuteNonQuery()
       Catch ex As SqlException
         Console.WriteLine(ex.Message)
+        Throw
       End Try
     End Sub
 
