@@ -17,14 +17,17 @@ Namespace Objects
       command.CommandText = "SELECT StratifierID, AgentID, Name, StratifierType, Description, Stratify, Units FROM TemporalStratifier ORDER BY StratifierID"
       command.CommandType = CommandType.Text
       Dim reader As SqlDataReader = command.ExecuteReader()
-      Do While reader.Read
-        Dim stratifier As New TemporalStratifier(reader)
-        ' SortedList.Add throws on a duplicate Id.
-        Me.Add(stratifier.Id, stratifier)
-      Loop
-      reader.Close()
-      reader = Nothing
-      command = Nothing
+      Try
+        Do While reader.Read
+          Dim stratifier As New TemporalStratifier(reader)
+          ' SortedList.Add throws on a duplicate Id.
+          Me.Add(stratifier.Id, stratifier)
+        Loop
+      Finally
+        reader.Close()
+        reader = Nothing
+        command = Nothing
+      End Try
     End Sub
 
     ''' <summary>
