@@ -27,7 +27,7 @@ Public Class OutcomeFixedForm
         Me.txtRawOF.SelectionColor = Me.txtRawOF.ForeColor
 
         ' Highlight this column
-        Me.txtRawOF.Select(col.Position - 1, col.Width)
+        Me.txtRawOF.Select(Math.Max(col.Position - 1, 0), col.Width)
         Me.txtRawOF.SelectionColor = System.Drawing.Color.White
         Me.txtRawOF.SelectionBackColor = System.Drawing.Color.Navy
 
