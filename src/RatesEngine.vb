@@ -7,7 +7,7 @@ Imports Ltas.Database
 Public Class RatesEngine
 
     ''' <summary>
-    ''' Never cleared, so after Cancel every later import on this instance stops at its first check.
+    ''' Set by Cancel and cleared at the start of each import on this instance.
     ''' </summary>
     Private mCancel As Boolean
     Public Event OnProgress(ByVal progressDescription As String, ByVal progressValue As Integer)
@@ -32,6 +32,8 @@ Public Class RatesEngine
         Dim sr As StreamReader = Nothing
         Dim newRateSet As RateSet = Nothing
         Dim rateConn As SqlConnection = Nothing
+        Dim rateDatabaseStarted As Boolean = False
+        mCancel = False
         Try
             sr = New StreamReader(importFile)
             newRateSet = CType(Objects.RateSet.ImportXml(sr), Objects.RateSet)
@@ -72,6 +74,7 @@ Public Class RatesEngine
                     newRateSet.CalendarPeriods.Count * causes.Minors.Count + 2)
             RaiseEvent OnProgress("Initializing Rate Set Database ...", 0)
 
+            rateDatabaseStarted = True
             If Not DatabaseEngine.CreateNewRateDatabase(conn, newRateSet.DatabaseName) Then
                 Throw New ApplicationException("Unable to create Rate database")
             End If
@@ -142,7 +145,7 @@ Public Class RatesEngine
                 If Not rateConn Is Nothing Then
                     rateConn.Close()
                 End If
-                If Not newRateSet Is Nothing Then
+                If Not newRateSet Is Nothing AndAlso rateDatabaseStarted Then
                     DatabaseEngine.DeleteDatabase(newRateSet.DatabaseName)
                 End If
             Catch
@@ -291,6 +294,7 @@ Public Class RatesEngine
 
         Dim sr As StreamReader = Nothing
         Dim causeMap As CauseMapSet = Nothing
+        mCancel = False
 
         Try
             sr = New StreamReader(importFile)
@@ -393,14 +397,14 @@ Public Class RatesEngine
                     Try
                         com.ExecuteNonQuery()
                     Catch ex As SqlException
-                        ' 2627 is the SQL Server unique key violation. Either error stops the loop
-                        ' without throwing, and rows inserted before it stay.
+                        ' 2627 is the SQL Server unique key violation. Either error is rethrown
+                        ' after the message, and rows inserted before it stay.
                         If ex.Number = 2627 Then
                             MsgBox("Cause Map contains a duplicate mapping for ICD " & values(1) & " revision " & values(0), MsgBoxStyle.Critical)
                         Else
                             MsgBox(ex.Message)
                         End If
-                        Exit While
+                        Throw
                     End Try
                 End If
 
