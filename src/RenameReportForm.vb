@@ -69,6 +69,7 @@ Public Class RenameReportForm
             If ((i <> mReportIndex) And reportName = mNewReportName) Then
                 MessageBox.Show("Another report already exists with the same name. Please choose a different name.", _
                     "LTAS.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                mNewReportName = Nothing
                 Return
             End If
         Next
