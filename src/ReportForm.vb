@@ -756,15 +756,17 @@ Public Class ReportForm
             Dim lWriter As TextWriter
 
             lWriter = New StreamWriter(dlgExportFile.FileName)
-            ' A non-empty horizontal stratifier means a cross-tab, so the grid layout is used.
-            ' Otherwise the list layout is used.
-            If mHorizontalStratifier.Trim.Length > 0 Then
-              ExportGridHTML(lWriter)
-            Else
-              ExportListHTML(lWriter)
-            End If
-
-            lWriter.Close()
+            Try
+              ' A non-empty horizontal stratifier means a cross-tab, so the grid layout is used.
+              ' Otherwise the list layout is used.
+              If mHorizontalStratifier.Trim.Length > 0 Then
+                ExportGridHTML(lWriter)
+              Else
+                ExportListHTML(lWriter)
+              End If
+            Finally
+              lWriter.Close()
+            End Try
         End Select
       End If
     ElseIf e.Button Is btnToggle Then
