@@ -21,7 +21,7 @@ Public Class ReportStyleForm
         Dim result As Boolean
 
         ' Set the selections on the wizard buttons.
-        MyBase.Wizard.SetWizardButtons(Utility.WizardButton.Back)
+        MyBase.Wizard.SetWizardButtons(Utility.WizardButton.Back Or Utility.WizardButton.Next)
         result = MyBase.OnSetActive()
 
         Return result
