@@ -60,8 +60,8 @@ Namespace Stratify
         Private mCancel As Boolean
 
         ''' <summary>
-        ''' Returns False only when cancelled. An exception is shown and swallowed, so the options
-        ''' below are still written as completed unless cancelled.
+        ''' Returns False when cancelled or when an exception is shown, and the options below are
+        ''' then not written as completed.
         ''' </summary>
         Public Function Execute(ByVal systemConnection As SqlClient.SqlConnection, ByVal studyConnection As SqlClient.SqlConnection, ByVal study As Objects.Study) As Boolean
             Dim tempstrat As Objects.TemporalStratifier = Nothing
@@ -510,6 +510,7 @@ Namespace Stratify
 
             Catch ex As Exception
                 MsgBox(ex.Message)
+                Return False
 
             Finally
 
