@@ -73,7 +73,7 @@ Partial Public Class StratifyProgressForm
                     StatusBar1.Text = "Calculated numerator: " & CStr(mStudy.StratifyOptions.Numerator)
                 End If
                 If Not mStudy.RateSet.Proportions And lblDenominator.Text <> FormatNumber(mStudy.StratifyOptions.Denominator, 2) Then
-                    StatusBar1.Text = "Calculated denominator: " & FormatNumber(mStudy.StratifyOptions.Denominator, 2)
+                    StatusBar1.Text = CStr(IIf(StatusBar1.Text.StartsWith("Calculated numerator: "), StatusBar1.Text & "; ", "")) & "Calculated denominator: " & FormatNumber(mStudy.StratifyOptions.Denominator, 2)
                 End If
             End If
         End If
