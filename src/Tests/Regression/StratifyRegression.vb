@@ -177,6 +177,7 @@ Namespace Tests.Regression
             mStudy.ImportOptions.BeginRiskAtFirstExposed = False
             mStudy.ImportOptions.BeginRiskAtStudyBegin = False
             mStudy.ImportOptions.EndRiskAtDlo = True
+            mStudy.ImportOptions.Update(mStudyConnection)
 
             ' Load Data
             LoadTestData()
