@@ -271,16 +271,19 @@ Namespace Tests.Unit
 		' than the in-memory ones.
 		cmd = New SqlCommand("Select AgentID,Name,Description,LagValue,LagUnits from Agent where AgentId = 99", mStudyConnection)
 		reader = cmd.ExecuteReader()
-		reader.Read()
-		agent = New Agent(reader)
-		' The reader must be closed before the delete runs, because SqlClient allows one open
-		' reader per connection by default.
-		reader.Close()
+		Try
+			reader.Read()
+			agent = New Agent(reader)
+		Finally
+			' The reader must be closed before the delete runs, because SqlClient allows one open
+			' reader per connection by default.
+			reader.Close()
 
-		' The row is deleted before the assertions, so a value mismatch still leaves no test row
-		' behind.
-		cmd = New SqlCommand("Delete from Agent where AgentId = 99", mStudyConnection)
-		cmd.ExecuteNonQuery()
+			' The row is deleted before the assertions, so a value mismatch still leaves no test row
+			' behind.
+			cmd = New SqlCommand("Delete from Agent where AgentId = 99", mStudyConnection)
+			cmd.ExecuteNonQuery()
+		End Try
 
 		Assert.AreEqual(99, agent.Id, "Case 2 - Id not saved")
 		Assert.AreEqual("TestName", agent.Name, "Case 2 - Name not saved")
@@ -340,14 +343,17 @@ Namespace Tests.Unit
 
 		cmd = New SqlCommand("Select AgentID,Name,Description,LagValue,LagUnits from Agent where AgentId = 99", mStudyConnection)
 		reader = cmd.ExecuteReader()
-		reader.Read()
-		agent = New Agent(reader)
-		reader.Close()
+		Try
+			reader.Read()
+			agent = New Agent(reader)
+		Finally
+			reader.Close()
 
-		' Cleanup comes before the comparisons so a failed assert does not leave row 99 in the
-		' table.
-		cmd = New SqlCommand("Delete from Agent where AgentId = 99", mStudyConnection)
-		cmd.ExecuteNonQuery()
+			' Cleanup comes before the comparisons so a failed assert does not leave row 99 in the
+			' table.
+			cmd = New SqlCommand("Delete from Agent where AgentId = 99", mStudyConnection)
+			cmd.ExecuteNonQuery()
+		End Try
 
 		Assert.AreEqual(99, agent.Id, "Case 2 - Id not saved")
 		Assert.AreEqual("TestName2", agent.Name, "Case 2 - Name not saved")
