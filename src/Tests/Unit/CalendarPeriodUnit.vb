@@ -304,20 +304,24 @@ Public Class CalendarPeriodUnit
 
         'Case 2 - Insert into the database
         Dim connection As SqlConnection = DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
-        command = CalendarPeriod.PrepareInsertCommand(connection)
-        period.Insert(command)
+        Try
+            command = CalendarPeriod.PrepareInsertCommand(connection)
+            period.Insert(command)
 
-        'Create new instance and reload for comparison
-        period = New CalendarPeriod
-        period.LoadFirst(connection)
-
-        'Delete the calendar period
-        command = New SqlCommand("Delete from CalendarPeriod where CalPdId = 99", connection)
-        ' The delete runs before the asserts, so a value mismatch still removes the row.
-        command.ExecuteNonQuery()
-
-        'Close connection
-        connection.Close()
+            'Create new instance and reload for comparison
+            period = New CalendarPeriod
+            period.LoadFirst(connection)
+        Finally
+            Try
+                'Delete the calendar period
+                command = New SqlCommand("Delete from CalendarPeriod where CalPdId = 99", connection)
+                ' The delete runs before the asserts, so a value mismatch still removes the row.
+                command.ExecuteNonQuery()
+            Finally
+                'Close connection
+                connection.Close()
+            End Try
+        End Try
 
         'Verify that the values have been restored from the database
         Assert.AreEqual(99, period.Id, "Case 2 - Id not saved")
