@@ -123,13 +123,13 @@ Namespace Tests.Unit
 
         <Test()> Public Sub Label()
             Dim cause As Cause = New Cause()
-            Assert.AreEqual(Nothing, cause.Description, "Case 1 - Default value mismatch.")
-            cause.Description = "Test Label"
-            Assert.AreEqual("Test Label", cause.Description, "Case 2 - New value mismatch.")
-            cause.Description = Nothing
-            Assert.AreEqual(Nothing, cause.Description, "Case 3 - New value mismatch.")
-            cause.Description = String.Empty
-            Assert.AreEqual(String.Empty, cause.Description, "Case 4 - New value mismatch.")
+            Assert.AreEqual(Nothing, cause.Label, "Case 1 - Default value mismatch.")
+            cause.Label = "Test Label"
+            Assert.AreEqual("Test Label", cause.Label, "Case 2 - New value mismatch.")
+            cause.Label = Nothing
+            Assert.AreEqual(Nothing, cause.Label, "Case 3 - New value mismatch.")
+            cause.Label = String.Empty
+            Assert.AreEqual(String.Empty, cause.Label, "Case 4 - New value mismatch.")
         End Sub
 
         <Test()> Public Sub Load()
