@@ -190,13 +190,16 @@ Namespace Tests.Unit
 			' text.
 			command.CommandText = "SELECT StratifierID, CategoryID, CategoryValue FROM FixedCategory Where CategoryID = 99"
 			Dim reader As SqlClient.SqlDataReader = command.ExecuteReader()
-			reader.Read()
-			cat = New Ltas.Objects.FixedCategory(reader)
-			reader.Close()
+			Try
+				reader.Read()
+				cat = New Ltas.Objects.FixedCategory(reader)
+			Finally
+				reader.Close()
 
-			' remove FixedCategory we inserted
-			command = New SqlClient.SqlCommand("Delete from FixedCategory where StratifierId = 1 And CategoryId = 99", mStudyConnection)
-			command.ExecuteNonQuery()
+				' remove FixedCategory we inserted
+				command = New SqlClient.SqlCommand("Delete from FixedCategory where StratifierId = 1 And CategoryId = 99", mStudyConnection)
+				command.ExecuteNonQuery()
+			End Try
 
 			Assert.AreEqual(99, cat.Id, "Case 2 - Id not saved")
 			Assert.AreEqual("Test", cat.Description, "Case 2 - Category not saved")
