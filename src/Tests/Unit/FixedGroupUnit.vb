@@ -344,14 +344,17 @@ Namespace Tests.Unit
         ' replacing its text after Insert has run.
         cmd.CommandText = "SELECT GroupID, StratifierID, CategoryID FROM FixedGroup where GroupID = 99"
         rdr = cmd.ExecuteReader()
-        rdr.Read()
-        testGroup = New FixedGroup(rdr)
-        rdr.Close()
+        Try
+            rdr.Read()
+            testGroup = New FixedGroup(rdr)
+        Finally
+            rdr.Close()
 
-        ' The delete runs before the assertions, so the row is removed even when an assertion
-        ' fails.
-        cmd = New SqlCommand("Delete from FixedGroup where StratifierId = 1 And GroupId = 99", mStudyConnection)
-        cmd.ExecuteNonQuery()
+            ' The delete runs before the assertions, so the row is removed even when an assertion
+            ' fails.
+            cmd = New SqlCommand("Delete from FixedGroup where StratifierId = 1 And GroupId = 99", mStudyConnection)
+            cmd.ExecuteNonQuery()
+        End Try
 
         Assert.AreEqual(99, CDec(testGroup.Id), "Case 2 - Id not saved")
         ' CategoryId is set to 1 but not checked after the read-back.
