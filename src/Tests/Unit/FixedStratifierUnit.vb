@@ -340,14 +340,17 @@ Namespace Tests.Unit
 
         cmd = New SqlCommand("Select StratifierId,Name,Description,Stratify from FixedStratifier where StratifierId = 99", mStudyConnection)
         rdr = cmd.ExecuteReader()
-        rdr.Read()
-        testStratifier = New FixedStratifier(rdr)
-        rdr.Close()
+        Try
+            rdr.Read()
+            testStratifier = New FixedStratifier(rdr)
+        Finally
+            rdr.Close()
 
-        ' The delete runs before the assertions, so the test row is removed even when an assertion
-        ' fails.
-        cmd = New SqlCommand("Delete from FixedStratifier where StratifierId = 99", mStudyConnection)
-        cmd.ExecuteNonQuery()
+            ' The delete runs before the assertions, so the test row is removed even when an assertion
+            ' fails.
+            cmd = New SqlCommand("Delete from FixedStratifier where StratifierId = 99", mStudyConnection)
+            cmd.ExecuteNonQuery()
+        End Try
 
         Assert.AreEqual(99, testStratifier.Id, "Case 2 - Id not saved")
         Assert.AreEqual("TestName", testStratifier.Name, "Case 2 - Name not saved")
@@ -430,14 +433,17 @@ Namespace Tests.Unit
 
         cmd = New SqlCommand("Select StratifierId,Name,Description,Stratify from FixedStratifier where StratifierId = 99", mStudyConnection)
         rdr = cmd.ExecuteReader()
-        rdr.Read()
-        ' The object is rebuilt from the database, so the assertions check the stored row and not
-        ' the modified instance.
-        testStratifier = New FixedStratifier(rdr)
-        rdr.Close()
+        Try
+            rdr.Read()
+            ' The object is rebuilt from the database, so the assertions check the stored row and not
+            ' the modified instance.
+            testStratifier = New FixedStratifier(rdr)
+        Finally
+            rdr.Close()
 
-        cmd = New SqlCommand("Delete from FixedStratifier where StratifierId = 99", mStudyConnection)
-        cmd.ExecuteNonQuery()
+            cmd = New SqlCommand("Delete from FixedStratifier where StratifierId = 99", mStudyConnection)
+            cmd.ExecuteNonQuery()
+        End Try
 
         Assert.AreEqual(99, testStratifier.Id, "Case 2 - Id not saved")
         Assert.AreEqual("TestName2", testStratifier.Name, "Case 2 - Name not saved")
