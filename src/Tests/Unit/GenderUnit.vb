@@ -316,23 +316,32 @@ Namespace Tests.Unit
 #Region " case 2: insert data, read, assert, delete "
 
 		Dim connection As SqlConnection = DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
+		Try
 
-		cmd = Gender.PrepareInsertCommand(connection)
-		testGender.Insert(cmd)
+			cmd = Gender.PrepareInsertCommand(connection)
+			testGender.Insert(cmd)
 
-		' The object is rebuilt from the stored row, so the assertions check what was saved rather
-		' than the values held in memory.
-		cmd = New SqlCommand("Select GenCatID,Description from GenderCategory where GenCatId = 99", connection)
-		rdr = cmd.ExecuteReader()
-		rdr.Read()
-		testGender = New Gender(rdr)
-		rdr.Close()
+			' The object is rebuilt from the stored row, so the assertions check what was saved rather
+			' than the values held in memory.
+			cmd = New SqlCommand("Select GenCatID,Description from GenderCategory where GenCatId = 99", connection)
+			rdr = cmd.ExecuteReader()
+			Try
+				rdr.Read()
+				testGender = New Gender(rdr)
+			Finally
+				rdr.Close()
+			End Try
 
-		' The delete runs before the assertions, so the test row is removed even when an assertion
-		' fails.
-		cmd = New SqlCommand("Delete from GenderCategory where GenCatId = 99", connection)
-		cmd.ExecuteNonQuery()
-		connection.Close()
+		Finally
+			' The delete runs before the assertions, so the test row is removed even when an assertion
+			' fails.
+			Try
+				cmd = New SqlCommand("Delete from GenderCategory where GenCatId = 99", connection)
+				cmd.ExecuteNonQuery()
+			Finally
+				connection.Close()
+			End Try
+		End Try
 
 		Assert.AreEqual(99, testGender.Id, "Case 2 - Id not saved")
 		Assert.AreEqual("Test", testGender.Description, "Case 2 - Description not saved")
