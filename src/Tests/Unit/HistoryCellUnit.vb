@@ -273,18 +273,21 @@ Namespace Tests.Unit
       command.CommandText = _
         "SELECT PersonID, CellID, CalPdId, AgeCatId, GroupID, PersonDays FROM HistoryCell where CellID = 99"
       reader = command.ExecuteReader()
-      reader.Read()
-      ' A fresh HistoryCell is loaded so the asserts see values read from the database, not the
-      ' values assigned above.
-      cell = New HistoryCell()
-      cell.Load(reader)
-      reader.Close()
+      Try
+        reader.Read()
+        ' A fresh HistoryCell is loaded so the asserts see values read from the database, not the
+        ' values assigned above.
+        cell = New HistoryCell()
+        cell.Load(reader)
+      Finally
+        reader.Close()
 
-      'clean up database by removing known non production record
-      command = New SqlCommand("Delete from HistoryCell where CellId = 99", mStudyConnection)
-      ' Cleanup runs before the asserts. A failing Assert throws, so cleanup placed after the
-      ' asserts would leave the CellID 99 row behind.
-      command.ExecuteNonQuery()
+        'clean up database by removing known non production record
+        command = New SqlCommand("Delete from HistoryCell where CellId = 99", mStudyConnection)
+        ' Cleanup runs before the asserts. A failing Assert throws, so cleanup placed after the
+        ' asserts would leave the CellID 99 row behind.
+        command.ExecuteNonQuery()
+      End Try
 
       Assert.AreEqual(99, cell.CellId, "Case 2 - CellId not saved")
       Assert.AreEqual("000000001", cell.PersonId, "Case 2 - PersonId not saved")
