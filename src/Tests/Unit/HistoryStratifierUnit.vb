@@ -310,21 +310,24 @@ Namespace Tests.Unit
       "SELECT HistoryID, StratifierID, DoubleValue, StringValue FROM HistoryStratifier " & _
       "WHERE HistoryID = 99"
       reader = command.ExecuteReader()
-      reader.Read()
-      ' A fresh stratifier is loaded so the asserts see stored values, not the values assigned
-      ' above.
-      stratifier = New HistoryStratifier()
-      stratifier.Load(reader)
-      reader.Close()
+      Try
+        reader.Read()
+        ' A fresh stratifier is loaded so the asserts see stored values, not the values assigned
+        ' above.
+        stratifier = New HistoryStratifier()
+        stratifier.Load(reader)
+      Finally
+        reader.Close()
 
-      'clean up database by removing known non production record
-      command = New SqlCommand("Delete from HistoryStratifier " & _
-        "where HistoryId = 99", mStudyConnection)
-      ' Stratifier rows are deleted before their History row, the reverse of insertion order. Both
-      ' deletes run before the asserts so a failing assert does not leave rows behind.
-      command.ExecuteNonQuery()
-      command = New SqlCommand("Delete from History where HistoryId = 99", mStudyConnection)
-      command.ExecuteNonQuery()
+        'clean up database by removing known non production record
+        command = New SqlCommand("Delete from HistoryStratifier " & _
+          "where HistoryId = 99", mStudyConnection)
+        ' Stratifier rows are deleted before their History row, the reverse of insertion order. Both
+        ' deletes run before the asserts so a failing assert does not leave rows behind.
+        command.ExecuteNonQuery()
+        command = New SqlCommand("Delete from History where HistoryId = 99", mStudyConnection)
+        command.ExecuteNonQuery()
+      End Try
 
       Assert.AreEqual(99, stratifier.HistoryId, "Case 2 - HistoryId not saved")
       Assert.AreEqual(2, stratifier.DoubleValue, "Case 2 - DoubleValue not saved")
