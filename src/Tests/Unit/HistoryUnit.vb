@@ -194,14 +194,17 @@ Namespace Tests.Unit
             command.CommandText = "SELECT HistoryID, PersonID, BeginDate, EndDate FROM History where HistoryID = 99"
             Dim reader As SqlDataReader
             reader = command.ExecuteReader()
-            reader.Read()
-            history = New Objects.History(reader)
-            reader.Close()
+            Try
+                reader.Read()
+                history = New Objects.History(reader)
+            Finally
+                reader.Close()
 
-            ' The delete runs before the asserts so a failed assertion does not leave the row
-            ' behind.
-            command = New SqlCommand("Delete from History where HistoryId = 99", mStudyConnection)
-            command.ExecuteNonQuery()
+                ' The delete runs before the asserts so a failed assertion does not leave the row
+                ' behind.
+                command = New SqlCommand("Delete from History where HistoryId = 99", mStudyConnection)
+                command.ExecuteNonQuery()
+            End Try
 
             Assert.AreEqual(99, history.Id, "Case 2 - Id not saved")
             Assert.AreEqual("000000001", history.PersonId, "Case 2 - PersonId not saved")
