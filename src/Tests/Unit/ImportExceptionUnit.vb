@@ -438,14 +438,17 @@ Namespace Tests.Unit
             myCommand.CommandText = "SELECT PersonID,InFile,Gender,Race,VitalStatus,Message,Fields,Line,BadData,[Action] FROM Exceptions Where Message = 'TestError!'"
 
             Dim myReader As SqlDataReader = myCommand.ExecuteReader
-            ' The constructor reads from the reader's current row, so Read must come before it.
-            myReader.Read()
-            myException = New Objects.ImportException(myReader)
-            myReader.Close()
+            Try
+                ' The constructor reads from the reader's current row, so Read must come before it.
+                myReader.Read()
+                myException = New Objects.ImportException(myReader)
+            Finally
+                myReader.Close()
 
-            ' Remove the test record.
-            myCommand = New SqlCommand("Delete from Exceptions Where Message = 'TestError!'", mStudyConnection)
-            myCommand.ExecuteNonQuery()
+                ' Remove the test record.
+                myCommand = New SqlCommand("Delete from Exceptions Where Message = 'TestError!'", mStudyConnection)
+                myCommand.ExecuteNonQuery()
+            End Try
 
             ' Reloaded values should match the inserted values.
             Assert.AreEqual("XXX", myException.BadData, "Case 2 - BadData not saved")
