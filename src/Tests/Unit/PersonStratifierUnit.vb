@@ -132,12 +132,15 @@ Namespace Tests.Unit
       sqlCommand.CommandText = "SELECT PersonID, StratifierID, StratifierValue FROM PersonStratifier where StratifierValue = 'Test99'"
       Dim reader As SqlDataReader
       reader = sqlCommand.ExecuteReader
-      reader.Read()
-      ' A fresh instance means the assertions see only what Load read, not the values set before
-      ' the insert.
-      testStratifier = New PersonStratifier()
-      testStratifier.Load(reader)
-      reader.Close()
+      Try
+        reader.Read()
+        ' A fresh instance means the assertions see only what Load read, not the values set before
+        ' the insert.
+        testStratifier = New PersonStratifier()
+        testStratifier.Load(reader)
+      Finally
+        reader.Close()
+      End Try
 
       ' cleanup
       sqlCommand = New SqlCommand("Delete from PersonStratifier where StratifierValue = 'Test99'", mStudyConnection)
