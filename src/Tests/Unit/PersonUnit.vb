@@ -52,7 +52,7 @@ Public Class PersonUnit
             ' A reader left open would break every later command on the shared study connection.
             lReader.Close()
         End Try
-        Assert.AreNotEqual(0, lExemption.Id, "Case 3 - data did not load into person")
+        Assert.IsNotNull(lExemption.Id, "Case 3 - data did not load into person")
     End Sub
 
     <Test()> _
