@@ -190,21 +190,30 @@ Namespace Tests.Unit
             Dim command As SqlCommand = Race.PrepareInsertCommand(connection)
             ' Insert takes the command from PrepareInsertCommand, not a connection. The stored
             ' RaceCatID is the given Id, since the row is read back as 99 below.
-            testRace.Insert(command)
-            ' Load the race again by selecting it by id
-            command = New SqlCommand( _
-                "Select RaceCatID,Description from RaceCategory where RaceCatId = 99", _
-                connection)
-            Dim reader As SqlDataReader = command.ExecuteReader
-            reader.Read()
-            testRace = New Race(reader)
-            reader.Close()
-            ' delete id from RaceCategory
-            command = New SqlCommand( _
-                "Delete from RaceCategory where RaceCatId = 99", _
-                connection)
-            command.ExecuteNonQuery()
-            connection.Close()
+            Try
+                testRace.Insert(command)
+                ' Load the race again by selecting it by id
+                command = New SqlCommand( _
+                    "Select RaceCatID,Description from RaceCategory where RaceCatId = 99", _
+                    connection)
+                Dim reader As SqlDataReader = command.ExecuteReader
+                Try
+                    reader.Read()
+                    testRace = New Race(reader)
+                Finally
+                    reader.Close()
+                End Try
+            Finally
+                Try
+                    ' delete id from RaceCategory
+                    command = New SqlCommand( _
+                        "Delete from RaceCategory where RaceCatId = 99", _
+                        connection)
+                    command.ExecuteNonQuery()
+                Finally
+                    connection.Close()
+                End Try
+            End Try
             ' Test Id Value
             Assert.AreEqual(99, testRace.Id, "Case 2 - Id not saved")
             ' Test Description
