@@ -221,15 +221,18 @@ Namespace Tests.Unit
             command.CommandText = "SELECT StratifierID, CategoryID, Label, CategoryWeight, CategoryDate, CategoryText FROM TemporalCategory Where CategoryId = 99"
             Dim reader As SqlDataReader = command.ExecuteReader()
 
-            reader.Read()
-            tc = New TemporalCategory(reader)
-            ' The reader must be closed before the delete can run on the same connection.
-            reader.Close()
+            Try
+                reader.Read()
+                tc = New TemporalCategory(reader)
+            Finally
+                ' The reader must be closed before the delete can run on the same connection.
+                reader.Close()
 
-            ' The row is deleted before the asserts so that a failing assert does not leave it in
-            ' the shared study database.
-            command = New SqlCommand("Delete from TemporalCategory where StratifierId = 1 And CategoryId = 99", mStudyConnection)
-            command.ExecuteNonQuery()
+                ' The row is deleted before the asserts so that a failing assert does not leave it in
+                ' the shared study database.
+                command = New SqlCommand("Delete from TemporalCategory where StratifierId = 1 And CategoryId = 99", mStudyConnection)
+                command.ExecuteNonQuery()
+            End Try
 
             Assert.AreEqual(99, tc.Id, "Case 2 - Id not saved")
             Assert.AreEqual("Test", tc.Category, "Case 2 - Category not saved")
@@ -401,13 +404,16 @@ Namespace Tests.Unit
             command.CommandText = "SELECT GroupID, StratifierID, CategoryID FROM TemporalGroup where GroupID = 99"
             Dim reader As SqlDataReader = command.ExecuteReader()
 
-            reader.Read()
-            tc = New TemporalGroup(reader)
-            reader.Close()
+            Try
+                reader.Read()
+                tc = New TemporalGroup(reader)
+            Finally
+                reader.Close()
 
-            ' Cleanup runs before the asserts, as in the TemporalCategory insert test.
-            command = New SqlCommand("Delete from TemporalGroup where GroupId = 99", mStudyConnection)
-            command.ExecuteNonQuery()
+                ' Cleanup runs before the asserts, as in the TemporalCategory insert test.
+                command = New SqlCommand("Delete from TemporalGroup where GroupId = 99", mStudyConnection)
+                command.ExecuteNonQuery()
+            End Try
 
             Assert.AreEqual(99, tc.Id, "Case 2 - Id not saved")
             Assert.AreEqual(2, tc.StratifierId, "Case 2 - StratifierId not saved")
