@@ -228,14 +228,17 @@ Public Class TemporalStratifierUnit
 
         cmd = New SqlCommand( "Select StratifierId,AgentId,Name,StratifierType,Description,Stratify,Units from TemporalStratifier where StratifierId = 99", mStudyConnection )
         Dim dr As SqlDataReader = cmd.ExecuteReader
-        dr.Read()
-        stratifier = New TemporalStratifier( dr )
-        dr.Close()
+        Try
+            dr.Read()
+            stratifier = New TemporalStratifier( dr )
+        Finally
+            dr.Close()
 
-        ' The delete runs before the asserts so a failed assertion does not leave row 99 behind
-        ' for the Update test, which inserts the same Id.
-        cmd = New SqlCommand( "Delete from TemporalStratifier where StratifierId = 99", mStudyConnection )
-        cmd.ExecuteNonQuery()
+            ' The delete runs before the asserts so a failed assertion does not leave row 99 behind
+            ' for the Update test, which inserts the same Id.
+            cmd = New SqlCommand( "Delete from TemporalStratifier where StratifierId = 99", mStudyConnection )
+            cmd.ExecuteNonQuery()
+        End Try
 
         Assert.AreEqual( 99, stratifier.Id, "Case 2 - Id not saved" )
         Assert.AreEqual( "TestName", stratifier.Name, "Case 2 - Name not saved" )
@@ -292,12 +295,15 @@ Public Class TemporalStratifierUnit
 
         cmd = New SqlCommand( "Select StratifierId,AgentId,Name,StratifierType,Description,Stratify,Units from TemporalStratifier where StratifierId = 99", mStudyConnection )
         Dim dr As SqlDataReader = cmd.ExecuteReader
-        dr.Read()
-        stratifier = New TemporalStratifier( dr )
-        dr.Close()
+        Try
+            dr.Read()
+            stratifier = New TemporalStratifier( dr )
+        Finally
+            dr.Close()
 
-        cmd = New SqlCommand( "Delete from TemporalStratifier where StratifierId = 99", mStudyConnection )
-        cmd.ExecuteNonQuery()
+            cmd = New SqlCommand( "Delete from TemporalStratifier where StratifierId = 99", mStudyConnection )
+            cmd.ExecuteNonQuery()
+        End Try
 
         Assert.AreEqual( 99, stratifier.Id, "Case 2 - Id not saved" )
         Assert.AreEqual( "TestName2", stratifier.Name, "Case 2 - Name not saved" )
