@@ -32,6 +32,8 @@ Public Class StringTransformer
             mBadData = rawValue
             mValid = False
             mTransformedValue = Left( rawValue, mMaxLength )
+            mMessage = "Length of data > " & mMaxLength
+            mAction = ValidationAction.Warning
         Else
             ' Len of Nothing is 0 in VB, so Nothing and whitespace-only values count as missing. A
             ' non-required field passes them through untrimmed.
