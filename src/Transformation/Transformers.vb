@@ -132,6 +132,10 @@ Namespace Transformation
         Next
 
       Else
+        If mUseTOD Then
+          mIcdRevisions = New IcdRevisionCollection
+          mIcdRevisions.Load(systemConnection)
+        End If
         Dim cmd = New SqlCommand("SELECT DISTINCT ICDRevisionID FROM CauseMap WHERE CauseMapSetID = @CauseMapSetId ORDER BY ICDRevisionID", systemConnection)
         cmd.Parameters.AddWithValue("@CauseMapSetId", mCauseMapSet.Id)
         Dim reader = cmd.ExecuteReader()
@@ -178,8 +182,8 @@ Namespace Transformation
           End If
         End If
       ElseIf mUseTOD Then
-        ' mIcdRevisions is filled only for an ICD map set, so this branch relies on it having been
-        ' loaded.
+        ' mIcdRevisions is filled for an ICD map set or when the revision at time of death is used,
+        ' so it is loaded here.
         revision = mIcdRevisions.Lookup(DateTransformer.ConvertDate(parts(columns.Item("OccurrenceDate").Number - 1)))
       Else
         'use global
