@@ -172,7 +172,7 @@ Public Class DatabaseEngine
     End Sub
 
 
-    ' /C Fix for Defect #8. Since tools are all run from the project database
+    ' /C Since tools are all run from the project database
     ' /C disallow opening projects across a network connection to protect ourselves
     ' /C from the inevitable networking problems.
 
@@ -297,7 +297,7 @@ Public Class DatabaseEngine
             End Try
 
             Try
-                ' /C Fix for defect #68. If the system is interrupted and that seems to happen
+                ' /C If the system is interrupted and that seems to happen
                 ' /C a disturbing amount in our work, then the back-up, old format .mdf file
                 ' /C will corrupt.
                 ' /C This try..catch section will at least get us to the point of detecting
@@ -566,7 +566,6 @@ Public Class DatabaseEngine
 
     End Sub
 
-    ' /C This is a fix for Defect #90
     Public Shared Sub DeleteDatabase(ByVal database As String)
         Dim systemConnection As SqlConnection = OpenDatabase("master")
 
@@ -608,7 +607,7 @@ Public Class DatabaseEngine
 
         If resetIdentity Then
 
-            ' /C Fix for Defect #648. When the Outcome table had its identity table reset
+            ' /C When the Outcome table had its identity table reset
             ' /C to 1 in the DBCC command, that caused a stat record for and outcome with
             ' /C outcome_id = 1 be ignored because it is interpreted the following way:
             ' /C   The outcome with id = 0 does not need a stat record, but every other

@@ -691,7 +691,7 @@ Namespace Objects
             ' entry years gives 28 Feb 1975, then 1 Mar 1975.
             firstRateDate = mBirthDate.AddYears(Study.FirstRateAge.EntryPointYears)
 
-            'Jira Ticket 595 - If the birth date is Feb 29th and year is non leap year, entry point should be March 1st (next day).
+            'If the birth date is Feb 29th and year is non leap year, entry point should be March 1st (next day).
             If mBirthDate.Day = 29 And mBirthDate.Month = 2 And firstRateDate.Day <> 29 Then
                 firstRateDate = firstRateDate.AddDays(1)
             End If
@@ -752,7 +752,7 @@ Namespace Objects
             Dim BirthdayEntryDate As DateTime
             BirthdayEntryDate = mBirthDate.AddYears(Study.FirstRateAge.EntryPointYears)
 
-            'Jira Ticket 595 - If the birth date is Feb 29th and year is non leap year, entry point should be March 1st (next day).
+            'If the birth date is Feb 29th and year is non leap year, entry point should be March 1st (next day).
             If mBirthDate.Day = 29 And mBirthDate.Month = 2 And BirthdayEntryDate.Day <> 29 Then
                 BirthdayEntryDate = BirthdayEntryDate.AddDays(1)
             End If
@@ -1193,7 +1193,7 @@ ExitLoop:
 
                     Case "TSLE"
                         Dim isExposed As Boolean = False
-                        'EXPOSE11--We don't do last exposed in gap history.  Only historical exposure.
+                        'We don't do last exposed in gap history.  Only historical exposure.
                         For index As Integer = mHistories.Count - 1 To 0 Step -1
                             Dim history As History = DirectCast(mHistories(index), History)
                             Dim tempHistoryStratifier As HistoryStratifier = _

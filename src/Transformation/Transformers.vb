@@ -157,7 +157,6 @@ Namespace Transformation
       ' occurrence date, then the study's single global revision.
       If mUseFile Then
         'rev is given as "1","2"..."10"
-        'note, this is defect 438 .
         Try
           ' The ICDRev column number is 1-based, hence the -1. Any failure here, such as a missing
           ' column or a short line, leaves revision at -1.
