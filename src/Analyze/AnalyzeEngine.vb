@@ -388,8 +388,8 @@ Namespace Analyze
                     If moveToTotalColumn Then
                         ' The copy into a SortedList writes the major causes in ascending id
                         ' order.
-                        Dim oeC2 As New SortedList(oeCauses)
-                        For Each index As Integer In oeC2.Keys
+                        Dim sortedOeCauses As New SortedList(oeCauses)
+                        For Each index As Integer In sortedOeCauses.Keys
                             Dim oeGrid(,) As ObservedExpectedCell = oeCauses(index)
                             Dim cause As Cause = mCauses(index)
                             ' Only integer majors get a code in the header, e.g. major 3 gives
@@ -406,8 +406,8 @@ Namespace Analyze
                 ' Writes the major grids still pending when the last group did not end on the last
                 ' minor cause.
                 If Not moveToTotalColumn Then
-                    Dim oeC2 As New SortedList(oeCauses)
-                    For Each index As Integer In oeC2.Keys
+                    Dim sortedOeCauses As New SortedList(oeCauses)
+                    For Each index As Integer In sortedOeCauses.Keys
                         Dim oeGrid(,) As ObservedExpectedCell = oeCauses(index)
                         Dim cause As Cause = mCauses(index)
                         If cause.Major > 0 And (Convert.ToInt32(cause.Major) - cause.Major) = 0 Then
@@ -734,21 +734,21 @@ Namespace Analyze
         ''' their units appended. Columns whose label is Nothing are dropped.
         ''' </summary>
         Private Function GeneratePageHeader(ByVal reader As SqlClient.SqlDataReader, ByVal hLabels As SortedList, ByVal vLabels As SortedList) As String
-            Dim grac As String = ""
+            Dim header As String = ""
             Dim delim As String = ""
             For Each ordinal As Integer In mPageOrdinals
                 Dim name As String = reader.GetName(ordinal)
                 Dim label As String = MapCategoryToLabel(name, reader.GetValue(ordinal))
                 If name <> mHorizontalStratifier And name <> mVerticalStratifier And Not label Is Nothing Then
-                    grac = grac & delim & name & "=" & label
+                    header = header & delim & name & "=" & label
                     If mTemporalStratifiers.Contains(name) Then
                         Dim stratifier As TemporalStratifier = mTemporalStratifiers(name)
-                        grac = grac & " " & stratifier.Units
+                        header = header & " " & stratifier.Units
                     End If
                     delim = ", "
                 End If
             Next
-            Return grac
+            Return header
         End Function
 
         ''' <summary>
@@ -893,12 +893,12 @@ Namespace Analyze
                 rowRefSR = grid(vIndex, refIndex).StandardRatio
                 rowRefD = grid(vIndex, refIndex).SumD
                 rowRefN = grid(vIndex, refIndex).Observed
-                Dim lagTime As Boolean = False
+                Dim hasZeroCell As Boolean = False
                 For hIndex As Integer = 0 To hLabels.Count
                     Dim row As DataRow = table.NewRow
                     row(0) = grid(vIndex, hIndex).Observed
                     ' Any zero count outside the lag-time cell makes the row's trend read "NR".
-                    If row(0) = 0 And Not (hIndex = 0 And mFirstCatIsLagTime) Then lagTime = True
+                    If row(0) = 0 And Not (hIndex = 0 And mFirstCatIsLagTime) Then hasZeroCell = True
                     row(1) = grid(vIndex, hIndex).PersonYears.ToString("N")
                     If hIndex = 0 And mFirstCatIsLagTime Then
                         row(2) = "" 'Don't display SRR for reference first cell when it represents a lag time.
@@ -970,7 +970,7 @@ Namespace Analyze
                     'Rothman's Trend
                     Dim row As DataRow = table.NewRow
                     row(0) = -1
-                    If lagTime Then
+                    If hasZeroCell Then
                         row(1) = "NR"
                         row(2) = "NR"
                     Else
@@ -1753,11 +1753,11 @@ Namespace Analyze
                 Else
                     Clause.Append(" = ")
                 End If
-                Dim funnyDelim As String = ""
+                Dim idDelim As String = ""
                 For Each category As ICategory In Categories.Values
-                    Clause.Append(funnyDelim)
+                    Clause.Append(idDelim)
                     Clause.Append(category.Id.ToString)
-                    funnyDelim = ","
+                    idDelim = ","
                 Next
                 If Categories.Count > 1 Then
                     Clause.Append(")")
@@ -1774,23 +1774,23 @@ Namespace Analyze
             ' Returns the minor codes under ParentMajor as a comma list, descending into
             ' sub-majors recursively, e.g. "5,6,7". An empty result leaves the delimiter
             ' unchanged.
-            Dim gc As New System.Text.StringBuilder()
+            Dim minorCodes As New System.Text.StringBuilder()
             Dim delim As String = ""
             For Each cause As Cause In mAllCauses.Values
                 If cause.Major < 0 And ParentMajor = cause.ParentMajor Then
-                    gc.Append(delim)
-                    gc.Append(cause.Minor)
+                    minorCodes.Append(delim)
+                    minorCodes.Append(cause.Minor)
                     delim = ","
                 ElseIf ParentMajor = cause.ParentMajor Then
                     Dim subCauses As String = GetCauses(cause.Major)
                     If subCauses.Length > 0 Then
-                        gc.Append(delim)
-                        gc.Append(subCauses)
+                        minorCodes.Append(delim)
+                        minorCodes.Append(subCauses)
                         delim = ","
                     End If
                 End If
             Next
-            Return gc.ToString
+            Return minorCodes.ToString
         End Function
     End Class
 End Namespace

@@ -46,7 +46,7 @@ Namespace Import
         ''' opened in Execute, which is separate from the one Execute uses for exceptions and
         ''' stratifiers.
         ''' </summary>
-        Public Sub DatabaseTask1()
+        Public Sub RunDatabaseTask()
             DatabaseTask(mStudyConnection)
         End Sub
 
@@ -184,7 +184,7 @@ Namespace Import
 
             mDatabaseQueue = Queue.Synchronized(New Queue(100))
             mStudyConnection = DatabaseEngine.OpenStudyConnection(studyConnection.Database)
-            mDatabaseThread = New Thread(AddressOf DatabaseTask1)
+            mDatabaseThread = New Thread(AddressOf RunDatabaseTask)
             mDatabaseThread.Start()
             'new fixed stratifiers
             Dim fixedStratifiers As FixedStratifierCollection
@@ -438,8 +438,8 @@ Namespace Import
                 Do While Not outcomeLine Is Nothing
                     Dim processOutcome As Boolean = True
                     outcomeFields = SplitLine(outcomeColumns, outcomeLine, mDelimiter)
-                    Dim idColumn2 As ImportColumn = outcomeColumns.Item("PersonID")
-                    outcomeId = outcomeFields(idColumn2.Number - 1)
+                    Dim outcomeIdColumn As ImportColumn = outcomeColumns.Item("PersonID")
+                    outcomeId = outcomeFields(outcomeIdColumn.Number - 1)
                     'check if outcome matches person
                     If outcomeId <> personId Then
                         'test whether it is an earlier outcome or a later outcome
@@ -448,7 +448,7 @@ Namespace Import
                             validationFailure.Action = ValidationAction.Termination
                             validationFailure.Message = "Outcome records not sorted"
                             validationFailure.Fields = "PersonID"
-                            validationFailure.BadData = outcomeFields(idColumn2.Number - 1)
+                            validationFailure.BadData = outcomeFields(outcomeIdColumn.Number - 1)
                             ' we want the person id, not the outcome id here.
                             GenerateException(DirectCast(personTransformers.Item("ID"), DataTransformer).TransformedValue, "Outcome", validationFailure, studyConnection, Nothing, outcomeLineNo)
                             Exit While
@@ -457,7 +457,7 @@ Namespace Import
                             validationFailure.Action = ValidationAction.Rejection
                             validationFailure.Message = "Missing required field"
                             validationFailure.Fields = "PersonID"
-                            validationFailure.BadData = outcomeFields(idColumn2.Number - 1)
+                            validationFailure.BadData = outcomeFields(outcomeIdColumn.Number - 1)
 
                             ' we want the person id, not the outcome id here.
                             GenerateException(DirectCast(personTransformers.Item("ID"), DataTransformer).TransformedValue, "Outcome", validationFailure, studyConnection, Nothing, outcomeLineNo)
@@ -468,7 +468,7 @@ Namespace Import
                             validationFailure.Action = ValidationAction.Rejection
                             validationFailure.Message = "No matching person"
                             validationFailure.Fields = "PersonID"
-                            validationFailure.BadData = outcomeFields(idColumn2.Number - 1)
+                            validationFailure.BadData = outcomeFields(outcomeIdColumn.Number - 1)
 
                             ' we want the person id, not the outcome id here.
                             GenerateException(DirectCast(personTransformers.Item("ID"), DataTransformer).TransformedValue, "Outcome", validationFailure, studyConnection, Nothing, outcomeLineNo)
@@ -548,39 +548,39 @@ Namespace Import
                 Do While Not historyLine Is Nothing
                     Dim processHistory As Boolean = True
                     historyFields = SplitLine(historyColumns, historyLine, mDelimiter)
-                    Dim idColumn3 As ImportColumn = historyColumns.Item("PersonID")
+                    Dim historyIdColumn As ImportColumn = historyColumns.Item("PersonID")
 
                     ' As with outcomes, blank and orphaned history lines fall through to the next
                     ' read. Every one of them before the next higher ID is consumed while this
                     ' person is current.
-                    If historyFields(idColumn3.Number - 1) <> personId Then
+                    If historyFields(historyIdColumn.Number - 1) <> personId Then
                         ' As with outcomes, a blank ID sorts below any matched ID. After the first
                         ' match, a blank ID ends the import as unsorted.
-                        If historyFields(idColumn3.Number - 1) < lastHistoryPersonId Then
+                        If historyFields(historyIdColumn.Number - 1) < lastHistoryPersonId Then
                             Dim validationFailure As New FailedValidation
                             validationFailure.Action = ValidationAction.Termination
                             validationFailure.Message = "History records not sorted"
                             validationFailure.Fields = "PersonID"
-                            validationFailure.BadData = historyFields(idColumn3.Number - 1)
+                            validationFailure.BadData = historyFields(historyIdColumn.Number - 1)
                             ' we want the person id, not the history id here.
                             GenerateException(CType(personTransformers.Item("ID"), DataTransformer).TransformedValue, "History", validationFailure, studyConnection, Nothing, historyLineNo)
                             Exit While
-                        ElseIf historyFields(idColumn3.Number - 1) = "" Then
+                        ElseIf historyFields(historyIdColumn.Number - 1) = "" Then
                             Dim validationFailure As New FailedValidation
 
                             validationFailure.Action = ValidationAction.Rejection
                             validationFailure.Message = "Missing required field"
                             validationFailure.Fields = "PersonID"
-                            validationFailure.BadData = historyFields(idColumn3.Number - 1)
+                            validationFailure.BadData = historyFields(historyIdColumn.Number - 1)
                             ' we want the person id, not the history id here.
                             GenerateException(CType(personTransformers.Item("ID"), Transformation.DataTransformer).TransformedValue, "History", validationFailure, studyConnection, Nothing, historyLineNo)
 
-                        ElseIf historyFields(idColumn3.Number - 1) < personId Then
+                        ElseIf historyFields(historyIdColumn.Number - 1) < personId Then
                             Dim validationFailure As New FailedValidation
                             validationFailure.Action = ValidationAction.Rejection
                             validationFailure.Message = "No matching person"
                             validationFailure.Fields = "PersonID"
-                            validationFailure.BadData = historyFields(idColumn3.Number - 1)
+                            validationFailure.BadData = historyFields(historyIdColumn.Number - 1)
                             ' we want the person id, not the history id here.
                             GenerateException(CType(personTransformers.Item("ID"), Transformation.DataTransformer).TransformedValue, "History", validationFailure, studyConnection, Nothing, historyLineNo)
                         Else
@@ -625,7 +625,7 @@ Namespace Import
                             ' failure object is reused, so each exception carries the message and
                             ' fields set just before it.
                             For Each stratifier As TemporalStratifier In mTemporalStratifiers.Values
-                                Dim idColumn4 As ImportColumn = CType(historyColumns.Item(stratifier.Column), ImportColumn)
+                                Dim stratifierColumn As ImportColumn = CType(historyColumns.Item(stratifier.Column), ImportColumn)
 
                                 If stratifier.StratifierType = "XL" Then
                                     Dim valueIndex As Single
@@ -634,27 +634,27 @@ Namespace Import
                                         ' non-numeric text throws and maps to -1. Blank,
                                         ' unparsable and negative values are all rejected. For
                                         ' example, "2.5" passes, while "-3" and "abc" fail.
-                                        valueIndex = historyFields(idColumn4.Number - 1)
+                                        valueIndex = historyFields(stratifierColumn.Number - 1)
                                     Catch ex As InvalidCastException
                                         valueIndex = -1
                                     Catch ex2 As FormatException
                                         valueIndex = -1
                                     End Try
                                     If valueIndex < 0 Then
-                                        If (historyFields(idColumn4.Number - 1).Trim = "") Then
+                                        If (historyFields(stratifierColumn.Number - 1).Trim = "") Then
                                             validationFailure.Message = "Stratifier is blank"
                                         Else
                                             validationFailure.Message = "Invalid value"
                                         End If
-                                        validationFailure.BadData = historyFields(idColumn4.Number - 1)
+                                        validationFailure.BadData = historyFields(stratifierColumn.Number - 1)
                                         validationFailure.Fields = stratifier.Name
                                         GenerateException(CType(personTransformers.Item("ID"), Transformation.DataTransformer).TransformedValue, "History", validationFailure, studyConnection, Nothing, historyLineNo)
                                         processHistory = False
                                     End If
                                 ElseIf stratifier.StratifierType = "CAT" Then
-                                    If (historyFields(idColumn4.Number - 1).Trim = "") Then
+                                    If (historyFields(stratifierColumn.Number - 1).Trim = "") Then
                                         validationFailure.Message = "Stratifier is blank"
-                                        validationFailure.BadData = historyFields(idColumn4.Number - 1)
+                                        validationFailure.BadData = historyFields(stratifierColumn.Number - 1)
                                         validationFailure.Fields = stratifier.Name
                                         GenerateException(CType(personTransformers.Item("ID"), Transformation.DataTransformer).TransformedValue, "History", validationFailure, studyConnection, Nothing, historyLineNo)
                                         processHistory = False

@@ -88,7 +88,7 @@ Namespace Stratify
             Dim personrejcnt As Integer = 0
             Dim personTotal As Integer = 0
             Dim historycnt As Integer = 0
-            Dim outcntcnt As Integer = 0
+            Dim outcomecnt As Integer = 0
             Dim denominatorCount As Long = 0
             Dim historyrejcnt As Integer = 0
             Dim hreader As SqlClient.SqlDataReader = Nothing
@@ -99,7 +99,7 @@ Namespace Stratify
 
             Try
                 Dim command1 As SqlClient.SqlCommand = studyConnection.CreateCommand
-                Dim command2 As SqlClient.SqlCommand
+                Dim groupInsertCommand As SqlClient.SqlCommand
 
                 ' Run the person query to get total person count (for progress bar)
                 command1.CommandText = "SELECT Count(PersonId) From Person"
@@ -132,10 +132,10 @@ Namespace Stratify
                 Dim hist As New ArrayList
                 ' Writes go on a third connection while both readers are still open.
                 bstudyConnection = Database.DatabaseEngine.OpenStudyConnection(studyConnection.Database)
-                Dim command3 As SqlClient.SqlCommand = Objects.HistoryCell.PrepareInsertCommand(bstudyConnection)
-                Dim command4 As SqlClient.SqlCommand = Objects.Outcome.PrepareUpdateCommand(bstudyConnection)
-                Dim command5 As SqlClient.SqlCommand = objects.Person.PrepareLoadCommand(bstudyConnection)
-                Dim command6 As SqlClient.SqlCommand = objects.Person.PrepareUpdateCommand(bstudyConnection)
+                Dim historyCellInsertCommand As SqlClient.SqlCommand = Objects.HistoryCell.PrepareInsertCommand(bstudyConnection)
+                Dim outcomeUpdateCommand As SqlClient.SqlCommand = Objects.Outcome.PrepareUpdateCommand(bstudyConnection)
+                Dim personLoadCommand As SqlClient.SqlCommand = objects.Person.PrepareLoadCommand(bstudyConnection)
+                Dim personUpdateCommand As SqlClient.SqlCommand = objects.Person.PrepareUpdateCommand(bstudyConnection)
                 Dim PersonId As String = ""
 
                 ' A closed reader is the end-of-data marker for the loops below.
@@ -150,7 +150,7 @@ Namespace Stratify
                     personcnt += 1
                     Dim endDate As Date = breader.GetDateTime(5)
                     Dim DOBDate As Date = breader.GetDateTime(4)
-                    Dim CERestrictions As Boolean = breader.GetBoolean(6)
+                    Dim deceased As Boolean = breader.GetBoolean(6)
                     Dim beginDate As Date = breader.GetDateTime(7)
 
                     ' Slurp up history rows for person until person does not match.
@@ -158,18 +158,18 @@ Namespace Stratify
                         ' A person's histories must be consecutive in HistoryId order. Otherwise
                         ' the same person is processed again as a new person.
                         historycnt += 1
-                        Dim val As New Objects.History
-                        val.Stratifiers = New ArrayList
-                        val.Load(breader)
-                        val.Stratifiers.Clear()
-                        hist.Add(val)
+                        Dim currentHistory As New Objects.History
+                        currentHistory.Stratifiers = New ArrayList
+                        currentHistory.Load(breader)
+                        currentHistory.Stratifiers.Clear()
+                        hist.Add(currentHistory)
                         If Not hreader.IsClosed Then
-                            While hreader.GetInt32(0) = val.Id
+                            While hreader.GetInt32(0) = currentHistory.Id
                                 ' Rows with a null StratifierId are consumed but not attached.
                                 If Not hreader.IsDBNull(1) Then
                                     Dim s As New Objects.HistoryStratifier
                                     s.Load(hreader)
-                                    val.Stratifiers.Add(s)
+                                    currentHistory.Stratifiers.Add(s)
                                 End If
                                 If Not hreader.Read Then
                                     hreader.Close()
@@ -234,12 +234,12 @@ Namespace Stratify
                         dates.Sort()
 
                         ' Start a transaction for historycells for each person, to avoid orphan cells for person.
-                        command3.Transaction = bstudyConnection.BeginTransaction
+                        historyCellInsertCommand.Transaction = bstudyConnection.BeginTransaction
                         ' Cell ids start at 1 for each person. Outcomes use 0 to mean no cell.
                         Dim i As Integer = 1
                         Dim hash As Long = -1
                         ' Person-days before this person, restored if the person is rejected.
-                        Dim cellCount As Long = denominatorCount
+                        Dim savedDenominatorCount As Long = denominatorCount
                         For hpos As Integer = 0 To dates.Count - 1
                             If hpos = dates.Count - 1 And endDate > beginDate Then
                                 ' Skip last date if endDate is after beginDate. It only closes the last period.
@@ -289,7 +289,7 @@ Namespace Stratify
                                 ' not counted.
                                 If hash <> -1 Then
                                     hc.CellId = i
-                                    hc.Insert(command3)
+                                    hc.Insert(historyCellInsertCommand)
                                     i += 1
                                     If Not study.RateSet.Proportions Then denominatorCount += hc.PersonDays
                                 End If
@@ -305,8 +305,8 @@ Namespace Stratify
                             ' we need to check for at least one positive-exposure stratify
                             ' temporal history for person.  If none, then throw all
                             ' person histories away.
-                            Dim tstrotherwise As Boolean = False
-                            Dim tstrwithexposure As Boolean = False
+                            Dim hasExposureStratifier As Boolean = False
+                            Dim hasPositiveExposure As Boolean = False
                             For Each p As Objects.History In hist
                                 For Each s As Objects.HistoryStratifier In p.Stratifiers
                                     Dim ts As Objects.TemporalStratifier = temporal(s.StratifierId)
@@ -314,16 +314,16 @@ Namespace Stratify
                                        ts.StratifierType <> "STAT" And
                                        ts.StratifierType <> "GCAT" And
                                        ts.StratifierType <> "CAT" Then
-                                        tstrotherwise = True
+                                        hasExposureStratifier = True
                                         If s.DoubleValue > 0.0 Then
-                                            tstrwithexposure = True
+                                            hasPositiveExposure = True
                                             Exit For
                                         End If
                                     End If
                                 Next
-                                If tstrwithexposure Then Exit For
+                                If hasPositiveExposure Then Exit For
                             Next
-                            If tstrotherwise And Not tstrwithexposure Then
+                            If hasExposureStratifier And Not hasPositiveExposure Then
                                 reject = "No exposure"
                                 hash = -1
                             End If
@@ -334,14 +334,14 @@ Namespace Stratify
                         If hash = -1 Then
                             personrejcnt += 1
                             historyrejcnt += hist.Count
-                            command3.Transaction.Rollback()
+                            historyCellInsertCommand.Transaction.Rollback()
                             ' Rejected.  Touch person.
                             Dim person As New objects.Person
-                            person.Load(command5, PersonId)
+                            person.Load(personLoadCommand, PersonId)
                             person.RejectReason = reject
-                            person.Update(command6)
+                            person.Update(personUpdateCommand)
                             ' Undoes the person-days added during the cell loop.
-                            denominatorCount = cellCount
+                            denominatorCount = savedDenominatorCount
                         Else
                             ' Accepted.  Increment the denominator count.
                             If study.RateSet.Proportions Then
@@ -349,13 +349,13 @@ Namespace Stratify
                                 ' persons.
                                 denominatorCount += 1
                             End If
-                            command3.Transaction.Commit()
+                            historyCellInsertCommand.Transaction.Commit()
                         End If
 
                         Dim outcomes As ArrayList = Objects.Outcome.Load(bstudyConnection, PersonId, Not study.RateSet.Multicause)
 
                         'the outcome dxdate is required to place the outcome in the correct historycell
-                        If CERestrictions Or study.RateSet.Diagnosis Then
+                        If deceased Or study.RateSet.Diagnosis Then
                             For Each c As Objects.Outcome In outcomes
                                 If hash = -1 Then
                                     ' 0 matches no HistoryCell, so the numerator join leaves this
@@ -365,15 +365,15 @@ Namespace Stratify
                                     ' i was incremented after each insert, so i - 1 is the last
                                     ' cell inserted for this person.
                                     c.CellId = i - 1
-                                    outcntcnt += 1
+                                    outcomecnt += 1
                                 End If
-                                c.Update(command4)
+                                c.Update(outcomeUpdateCommand)
                             Next
                         End If
                     End If
                     ' Progress is raised every 20 persons.
                     If (personcnt Mod 20) = 0 Then
-                        RaiseEvent OnProgress("Stratifying temporal stratifiers...", CInt((personcnt * 100) / personTotal), personcnt, personrejcnt, historycnt, historyrejcnt, outcntcnt, denominatorCount)
+                        RaiseEvent OnProgress("Stratifying temporal stratifiers...", CInt((personcnt * 100) / personTotal), personcnt, personrejcnt, historycnt, historyrejcnt, outcomecnt, denominatorCount)
                     End If
                 End While
                 If Not breader.IsClosed Then breader.Close()
@@ -407,20 +407,20 @@ Namespace Stratify
                         End If
                     End While
                     Dim person As New objects.Person
-                    person.Load(command5, PersonId)
+                    person.Load(personLoadCommand, PersonId)
                     ' A person with no PersonStratifier rows is never visited, and their GroupId
                     ' is left unchanged.
                     person.GroupId = personHash + 1
-                    person.Update(command6)
+                    person.Update(personUpdateCommand)
                     ' Fires on the first person and every 20th after. The percentage is still
                     ' taken against the full person count.
                     If fixedPersonCount Mod 20 = 1 Then
-                        RaiseEvent OnProgress("Stratifying fixed stratifiers...", CInt((fixedPersonCount * 100) / personTotal), personcnt, personrejcnt, historycnt, historyrejcnt, outcntcnt, denominatorCount)
+                        RaiseEvent OnProgress("Stratifying fixed stratifiers...", CInt((fixedPersonCount * 100) / personTotal), personcnt, personrejcnt, historycnt, historyrejcnt, outcomecnt, denominatorCount)
                     End If
                 End While
                 If Not breader.IsClosed Then breader.Close()
                 If Not hreader.IsClosed Then hreader.Close()
-                RaiseEvent OnProgress("Processing temporal stratify groups...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcntcnt, denominatorCount)
+                RaiseEvent OnProgress("Processing temporal stratify groups...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcomecnt, denominatorCount)
 
                 ' Pass two - now that history cells have been marked with group id,
                 ' iterate distinct group ids and create stratify datarow for
@@ -428,7 +428,7 @@ Namespace Stratify
                 command1.CommandText = "SELECT DISTINCT GroupId From HistoryCell Where GroupId Is Not Null"
                 ' hreader is closed by now, so this connection is free for inserts while breader
                 ' runs on studyConnection.
-                command2 = Objects.TemporalGroup.PrepareInsertCommand(hstudyConnection)
+                groupInsertCommand = Objects.TemporalGroup.PrepareInsertCommand(hstudyConnection)
 
                 Dim tg As New Objects.TemporalGroup
                 breader = command1.ExecuteReader()
@@ -441,7 +441,7 @@ Namespace Stratify
                             Dim tempCategory As Objects.TemporalCategory = DeriveCategory(temporalstratifier.Id, temporalCategories, tg.Id)
                             tg.StratifierId = temporalstratifier.Id
                             tg.CategoryId = tempCategory.Id
-                            tg.Insert(command2)
+                            tg.Insert(groupInsertCommand)
                         End If
                     Next
                 End While
@@ -450,9 +450,9 @@ Namespace Stratify
                 ' Pass three - now that person has been marked with group id,
                 ' iterate distinct group ids and create stratify datarow for
                 ' each one in stratify groups table.
-                RaiseEvent OnProgress("Processing fixed stratify groups...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcntcnt, denominatorCount)
+                RaiseEvent OnProgress("Processing fixed stratify groups...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcomecnt, denominatorCount)
                 command1.CommandText = "SELECT DISTINCT GroupId From Person Where GroupId Is Not Null"
-                command2 = Objects.FixedGroup.PrepareInsertCommand(hstudyConnection)
+                groupInsertCommand = Objects.FixedGroup.PrepareInsertCommand(hstudyConnection)
                 Dim fg As New Objects.FixedGroup
                 breader = command1.ExecuteReader()
                 While breader.Read And Not mcancel
@@ -463,7 +463,7 @@ Namespace Stratify
                             Dim fixedCategory As Objects.FixedCategory = DeriveCategory(fixedstratifier.Id, fixedCategories, fg.Id)
                             fg.StratifierId = fixedstratifier.Id
                             fg.CategoryId = fixedCategory.Id
-                            fg.Insert(command2)
+                            fg.Insert(groupInsertCommand)
                         End If
                     Next
                 End While
@@ -471,7 +471,7 @@ Namespace Stratify
 
                 'generate the cohort numerator table
                 If Not mcancel Then
-                    RaiseEvent OnProgress("Generating Cohort Numerator...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcntcnt, denominatorCount)
+                    RaiseEvent OnProgress("Generating Cohort Numerator...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcomecnt, denominatorCount)
 
                     ' Outcomes join on both CellID and PersonID, because cell ids repeat across
                     ' persons.
@@ -484,7 +484,7 @@ Namespace Stratify
                     command1.ExecuteNonQuery()
 
                     'generate the cohort denominator table
-                    RaiseEvent OnProgress("Generating Cohort Denominator...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcntcnt, denominatorCount)
+                    RaiseEvent OnProgress("Generating Cohort Denominator...", 100, personcnt, personrejcnt, historycnt, historyrejcnt, outcomecnt, denominatorCount)
                     If study.RateSet.Proportions Then
                         ' Proportions mode counts cells, not days. Both variants skip zero-day
                         ' cells.

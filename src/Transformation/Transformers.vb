@@ -306,7 +306,7 @@ Namespace Transformation
     End Sub
 
     Public Shared Function ConvertDate(ByVal rawValue As String) As DateTime
-      Dim mValue As DateTime
+      Dim parsedDate As DateTime
 
       ' Example: "07041990" becomes "07/04/1990". Blank month and day default to 07 and 15, and a
       ' blank year gives Nothing (DateTime.MinValue). Positions 3 and 6 are forced to "/", so any
@@ -315,7 +315,7 @@ Namespace Transformation
         rawValue = Mid(rawValue, 1, 2) & "/" & Mid(rawValue, 3, 2) & "/" & Mid(rawValue, 5)
       End If
       If Len(rawValue) <> 10 Then
-        mValue = Nothing
+        parsedDate = Nothing
       Else
         If Mid(rawValue, 1, 2) = "  " Then Mid(rawValue, 1, 2) = "07"
         Mid(rawValue, 3, 1) = "/"
@@ -323,18 +323,18 @@ Namespace Transformation
         Mid(rawValue, 6, 1) = "/"
 
         If Mid(rawValue, 7, 4) = "    " Then
-          mValue = Nothing
+          parsedDate = Nothing
         Else
           Try
             ' CDate parses using the current culture and throws InvalidCastException on
             ' unparseable text.
-            mValue = CDate(rawValue)
+            parsedDate = CDate(rawValue)
           Catch ex As InvalidCastException
-            mValue = Nothing
+            parsedDate = Nothing
           End Try
         End If
       End If
-      Return mValue
+      Return parsedDate
     End Function
 
     Public Overrides Sub Transform(ByVal rawValue As String, ByVal connection As System.Data.SqlClient.SqlConnection, ByVal columns As System.Collections.Hashtable, ByVal parts() As String)
@@ -343,7 +343,7 @@ Namespace Transformation
       mBadData = rawValue
       mFields = columns.Item(mDateColumn).Label
 
-      Dim mValue As DateTime
+      Dim parsedDate As DateTime
       If Len(rawValue) = 8 And InStr(rawValue, "/") < 1 Then
         rawValue = Mid(rawValue, 1, 2) & "/" & Mid(rawValue, 3, 2) & "/" & Mid(rawValue, 5)
       End If
@@ -394,8 +394,8 @@ Namespace Transformation
       End If
 
       Try
-        mValue = CDate(rawValue)
-        TransformedValue = mValue.ToString("s", DateTimeFormatInfo.InvariantInfo)
+        parsedDate = CDate(rawValue)
+        TransformedValue = parsedDate.ToString("s", DateTimeFormatInfo.InvariantInfo)
         ' An imputed month or day keeps the converted value, but the field is marked invalid so it
         ' is reported for redemption.
         If mAction <> Validation.ValidationAction.Redemption Then
