@@ -23,15 +23,15 @@ Public Class AgentCollection
         command.CommandType = CommandType.Text
 
         Dim reader As SqlDataReader = command.ExecuteReader
-        Dim observedExpected As Agent
+        Dim agent As Agent
 
         Try
         While reader.Read
 
-            observedExpected = New Agent(reader)
+            agent = New Agent(reader)
 
             ' A repeated Id throws ArgumentException, so calling Load twice without Clear fails.
-            Add(observedExpected.Id, observedExpected)
+            Add(agent.Id, agent)
 
         End While
         Finally

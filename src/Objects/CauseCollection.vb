@@ -63,12 +63,12 @@ Namespace Objects
                 ' The first major cause whose Major equals this ParentMajor becomes the parent. The
                 ' search includes the cause just added. If nothing matches, ParentId stays 0.
                 For i = 1 To Count
-                    Dim mhm As Cause
+                    Dim candidate As Cause
 
                     'get parent major id(sortedListindex)
-                    mhm = CType(Me.Item(i), Cause)
+                    candidate = CType(Me.Item(i), Cause)
 
-                    If mhm.Minor = -1 AndAlso mhm.Major = cause.ParentMajor Then
+                    If candidate.Minor = -1 AndAlso candidate.Major = cause.ParentMajor Then
                         cause.ParentId = i
                         Exit For
                     End If

@@ -33,8 +33,8 @@ Namespace Objects
             Try
             writer.Write("<HistoryStratifierList>")
             Do While reader.Read()
-                Dim compositeStratifier As New HistoryStratifier(reader)
-                Dim record As String = compositeStratifier.ExportXml
+                Dim historyStratifier As New HistoryStratifier(reader)
+                Dim record As String = historyStratifier.ExportXml
                 ' Cuts off each record's XML declaration so all records fit under one root. This
                 ' relies on the declaration being there.
                 writer.Write(record.Substring(record.IndexOf("?>") + 2))

@@ -919,7 +919,7 @@ Namespace Objects
             ' do colum mapping for person file
             ReportColumns(mainTable, "Mapping of Person Fields", mPersonColumns)
 
-            Dim substr As String
+            Dim separator As String
 
             ' Outcome options
             mainRow = mainTable.NewRow
@@ -961,26 +961,26 @@ Namespace Objects
                 mainRow(0) = "Optional History Fields - Exposure Agents"
                 mainRow(1) = ag.Name
                 mainRow(2) = ""
-                substr = ""
+                separator = ""
                 If ag.StratifyLevel Then
-                    mainRow(2) = mainRow(2) & substr & "Level"
-                    substr = ","
+                    mainRow(2) = mainRow(2) & separator & "Level"
+                    separator = ","
                 End If
                 If ag.StratifyDuration Then
-                    mainRow(2) = mainRow(2) & substr & "Duration"
-                    substr = ","
+                    mainRow(2) = mainRow(2) & separator & "Duration"
+                    separator = ","
                 End If
                 If ag.StratifyTsfe Then
-                    mainRow(2) = mainRow(2) & substr & "TSFE"
-                    substr = ","
+                    mainRow(2) = mainRow(2) & separator & "TSFE"
+                    separator = ","
                 End If
                 If ag.StratifyTsle Then
-                    mainRow(2) = mainRow(2) & substr & "TSLE"
-                    substr = ","
+                    mainRow(2) = mainRow(2) & separator & "TSLE"
+                    separator = ","
                 End If
                 If ag.StratifyStatus Then
-                    mainRow(2) = mainRow(2) & substr & "Exposure Status"
-                    substr = ","
+                    mainRow(2) = mainRow(2) & separator & "Exposure Status"
+                    separator = ","
                 End If
                 mainTable.Rows.Add(mainRow)
             Next

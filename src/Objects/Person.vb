@@ -243,8 +243,8 @@ Namespace Objects
             Dim earliestDeath As DateTime
             Dim outcomes As ArrayList
             Dim histories As ArrayList
-            Dim dlo As Date
-            Dim beginDate As Date
+            Dim studyEndDate As Date
+            Dim studyBeginDate As Date
             Dim hasOutcome As Boolean
             Dim inRates As Boolean
             Dim riskBeforeRates As Boolean
@@ -254,8 +254,8 @@ Namespace Objects
 
             '*** SINGLE FIELD VALIDATIONS ***
 
-            dlo = Study.ImportOptions.StudyEndDate
-            beginDate = Study.ImportOptions.StudyBeginDate
+            studyEndDate = Study.ImportOptions.StudyEndDate
+            studyBeginDate = Study.ImportOptions.StudyBeginDate
 
             ' *** GENDER_NOT_IN_RATES, REJECTION ***
             failedValidations.Assert("Person", _
@@ -290,7 +290,7 @@ Namespace Objects
                                              mLine, _
                                              LastObservationDate <> Nothing)
                 Else
-                    LastObservationDate = dlo
+                    LastObservationDate = studyEndDate
                 End If
             End If
 
@@ -326,9 +326,9 @@ Namespace Objects
                                             LastObservationDate.ToShortDateString, _
                                             "DLO", _
                                             mLine, _
-                                            LastObservationDate <= dlo) Then
+                                            LastObservationDate <= studyEndDate) Then
 
-                LastObservationDate = dlo
+                LastObservationDate = studyEndDate
                 DeceasedFlag = False
             End If
 
@@ -344,7 +344,7 @@ Namespace Objects
             If Study.ImportOptions.IncludeRiskBegin And Study.ImportOptions.BeginRiskFromPersonFile Then
 
                 '*** RISK_BEGIN_GREATER_THAN_DLO, REJECTION ***             
-                If LastObservationDate <> dlo Then
+                If LastObservationDate <> studyEndDate Then
                     failedValidations.Assert("Person", _
                                     ValidationAction.Rejection, _
                                     "Risk Begin > DLO", _
@@ -361,7 +361,7 @@ Namespace Objects
                                          RiskBeginDate.ToShortDateString, _
                                          "Risk Begin", _
                                          mLine, _
-                                         mRiskBeginDate < dlo)
+                                         mRiskBeginDate < studyEndDate)
 
                 '*** BIRTH_DATE_GREATER_THAN_RISK_BEGIN, WARNING ***
                 riskBeforeRates = mRiskBeginDate <= mBirthDate
@@ -583,11 +583,11 @@ Namespace Objects
 
                 Dim accepted As Boolean = False
                 For Each history As History In mHistories
-                    If history.BeginDate <= dlo And history.EndDate >= beginDate Then
+                    If history.BeginDate <= studyEndDate And history.EndDate >= studyBeginDate Then
                         accepted = True
                         Exit For
                     End If
-                    If history.EndDate >= beginDate And history.EndDate <= dlo Then
+                    If history.EndDate >= studyBeginDate And history.EndDate <= studyEndDate Then
                         accepted = True
                         Exit For
                     End If
@@ -660,9 +660,9 @@ Namespace Objects
                 ' Histories ending after the DLO are left as they are.
                 If earliestDeath < LastObservationDate Then
 
-                    For Each failedValidation As History In mHistories
-                        If failedValidation.EndDate <= LastObservationDate And failedValidation.EndDate > earliestDeath And failedValidation.BeginDate <= earliestDeath Then
-                            failedValidation.EndDate = earliestDeath
+                    For Each history As History In mHistories
+                        If history.EndDate <= LastObservationDate And history.EndDate > earliestDeath And history.BeginDate <= earliestDeath Then
+                            history.EndDate = earliestDeath
                         End If
                     Next
                     LastObservationDate = earliestDeath
@@ -710,7 +710,7 @@ Namespace Objects
             End If
 
             If Study.ImportOptions.BeginRiskAtStudyBegin = True Then
-                If beginDate > mRiskBeginDate Then mRiskBeginDate = beginDate
+                If studyBeginDate > mRiskBeginDate Then mRiskBeginDate = studyBeginDate
             End If
 
             If Study.ImportOptions.BeginRiskUsingGlobal = True Then
@@ -722,16 +722,16 @@ Namespace Objects
             ' first exposure. Values that are not Double are ignored.
             If Study.ImportOptions.BeginRiskAtFirstExposed = True Then
                 For Each checkHistory As History In mHistories
-                    Dim loopContinue As Boolean = False
+                    Dim foundExposure As Boolean = False
                     For Each historyStratifier As HistoryStratifier In checkHistory.Stratifiers
                         If TypeOf historyStratifier.Value Is Double Then
                             If historyStratifier.DoubleValue > 0 Then
-                                loopContinue = True
+                                foundExposure = True
                                 Exit For
                             End If
                         End If
                     Next
-                    If loopContinue = True Then
+                    If foundExposure = True Then
                         If checkHistory.BeginDate > mRiskBeginDate Then mRiskBeginDate = checkHistory.BeginDate
                         Exit For
                     End If
@@ -802,7 +802,6 @@ Namespace Objects
             ' *** GENDER CODE ***
             Dim genders As New Hashtable
             Dim values As String
-            Dim genderCode As String
             Dim index As Integer
             For Each gender As Gender In Study.GenderCategories.Values
                 index = Study.ImportOptions.Genders.IndexOf(gender.Description)
@@ -813,8 +812,7 @@ Namespace Objects
                 ' only, so codes match exactly as written. Hashtable.Add throws if the same raw
                 ' code appears under two categories.
                 For Each value As String In values.Split(CChar(","))
-                    genderCode = CStr(value)
-                    genders.Add(genderCode, gender.Id)
+                    genders.Add(value, gender.Id)
                 Next
             Next
             transformer = New CodeTransformer("GenderCode", genders)
@@ -824,15 +822,13 @@ Namespace Objects
             ' *** RACE CODE ***
             Dim races As New Hashtable
             Dim raceValues As String
-            Dim raceCode As String
             For Each race As Race In Study.RaceCategories.Values
                 index = Study.ImportOptions.Races.IndexOf(race.Description)
                 If index = -1 Then index = race.Id - 1
                 raceValues = CStr(Study.ImportOptions.RaceMappings(index))
 
                 For Each value As String In raceValues.Split(CChar(","))
-                    raceCode = CStr(value)
-                    races.Add(raceCode, race.Id)
+                    races.Add(value, race.Id)
                 Next
             Next
             transformer = New CodeTransformer("RaceCode", races)
@@ -1062,11 +1058,11 @@ Namespace Objects
         End Sub
 
         Public Function ExportXml() As String
-            Dim xml As New XmlSerializer(Me.GetType)
-            Dim stream As New StringWriter
-            xml.Serialize(stream, Me)
+            Dim serializer As New XmlSerializer(Me.GetType)
+            Dim writer As New StringWriter
+            serializer.Serialize(writer, Me)
 
-            Return stream.ToString
+            Return writer.ToString
         End Function
 
         ''' <summary>

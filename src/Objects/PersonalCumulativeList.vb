@@ -173,7 +173,6 @@ Namespace Objects
 
             'Write out the headers
             writer.Write("PersonId,Name")
-            Dim NumStrats As Integer = 0
 
             'set up the StratifierList, it will have the values of the stratifier doses.
             Dim StratifierList As New SortedList
@@ -184,7 +183,6 @@ Namespace Objects
                 If ts.StratifierType = "XD" Or ts.StratifierType = "XL" Or ts.StratifierType = "TSFE" Or ts.StratifierType = "TSLE" Then
                     writer.Write(",")
                     writer.Write(ts.Name)
-                    NumStrats += 1
                     ' Add throws ArgumentException if tsc yields the same Id twice.
                     StratifierList.Add(ts.Id, 0.0)
                 End If
@@ -253,8 +251,6 @@ Namespace Objects
             End If
 
             command.CommandTimeout = 120
-
-            Dim ds As DataSet = New DataSet
 
             Dim reader As SqlClient.SqlDataReader = command.ExecuteReader()
 

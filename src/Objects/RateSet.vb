@@ -289,20 +289,20 @@ Namespace Objects
       If (DatabaseName Is Nothing OrElse DatabaseName.Length <= 0) Then Return
 
       Dim ageList As New AgeCollection()
-      Dim res As SqlConnection
+      Dim rateSetConnection As SqlConnection
       Dim genderList As New GenderCollection()
       Dim raceList As New RaceCollection()
       Dim periods As New CalendarPeriodCollection()
 
-      res = Database.DatabaseEngine.OpenRateSetConnection(DatabaseName)
+      rateSetConnection = Database.DatabaseEngine.OpenRateSetConnection(DatabaseName)
       Try
-        ageList.Load(res)
-        periods.Load(res)
-        genderList.Load(res)
-        raceList.Load(res)
+        ageList.Load(rateSetConnection)
+        periods.Load(rateSetConnection)
+        genderList.Load(rateSetConnection)
+        raceList.Load(rateSetConnection)
       Finally
         ' The rate-set connection is closed even if one of the loads throws.
-        res.Close()
+        rateSetConnection.Close()
       End Try
 
       ' The lists are replaced only after all four loads succeed. A failed load leaves the

@@ -359,8 +359,7 @@ Public Class Report
     ''' NULL.
     ''' </summary>
     Public Shared Function Load(ByVal Reader As SqlDataReader) As Report
-        Dim Result As Report = CType(Report.ImportXml(Reader.GetString(2)), Report)
-        Return Result
+        Return CType(Report.ImportXml(Reader.GetString(2)), Report)
     End Function
 
     Public Shared Function Load(ByVal Connection As SqlConnection, ByVal Name As String) As Report

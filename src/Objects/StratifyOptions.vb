@@ -413,11 +413,9 @@ Namespace Objects
         ''' The reader must already be positioned on a row, as Read() has returned True.
         ''' </summary>
         Public Shared Function Load(ByVal Reader As System.Data.SqlClient.SqlDataReader) As StratifyOptions
-            Dim options As StratifyOptions
             ' Column 2 is Definition in the SELECT list. The cast assumes the stored XML describes
             ' a StratifyOptions.
-            options = CType(ImportXml(Reader.GetString(2)), StratifyOptions)
-            Return options
+            Return CType(ImportXml(Reader.GetString(2)), StratifyOptions)
         End Function
 
         Public Shared Function Load(ByVal Connection As System.Data.SqlClient.SqlConnection) As StratifyOptions
