@@ -157,22 +157,22 @@ Public Class AnalyzeWizard
         mReportOptions.cmboHorizontal.Items.Clear()
         mReportOptions.cmboVertical.Items.Clear()
 
-        If mGenderNode.ImageIndex <> 0 Then
+        If mGenderNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
             mReportOptions.cmboHorizontal.Items.Add("Gender")
             mReportOptions.cmboVertical.Items.Add("Gender")
         End If
 
-        If mRaceNode.ImageIndex <> 0 Then
+        If mRaceNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
             mReportOptions.cmboHorizontal.Items.Add("Race")
             mReportOptions.cmboVertical.Items.Add("Race")
         End If
 
-        If mAgeNode.ImageIndex <> 0 Then
+        If mAgeNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
             mReportOptions.cmboHorizontal.Items.Add("Age")
             mReportOptions.cmboVertical.Items.Add("Age")
         End If
 
-        If mCalPdNode.ImageIndex <> 0 Then
+        If mCalPdNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
             mReportOptions.cmboHorizontal.Items.Add("Calendar Period")
             mReportOptions.cmboVertical.Items.Add("Calendar Period")
         End If
@@ -180,7 +180,7 @@ Public Class AnalyzeWizard
 
         ' Cause is offered only as the row variable of a list, only outside person years, and only
         ' when the causes root is selected.
-        If Not mReportStyle.rbPersonYears.Checked And mDiseaseNode.ImageIndex <> 0 _
+        If Not mReportStyle.rbPersonYears.Checked And mDiseaseNode.ImageIndex <> CategorySelectionForm.CHECK_NONE _
             And mReportStyle.rbList.Checked Then
             mReportOptions.cmboVertical.Items.Add("Cause")
         End If
@@ -190,7 +190,7 @@ Public Class AnalyzeWizard
 
         For Each strat In mFixedNodes.Keys
             node = DirectCast(mFixedNodes.Item(strat), TreeNode)
-            If node.ImageIndex <> 0 Then
+            If node.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                 mReportOptions.cmboHorizontal.Items.Add(strat)
                 mReportOptions.cmboVertical.Items.Add(strat)
             End If
@@ -199,7 +199,7 @@ Public Class AnalyzeWizard
         Dim t As String
         For Each t In mTemporalNodes.Keys
             node = DirectCast(mTemporalNodes.Item(t), TreeNode)
-            If node.ImageIndex <> 0 Then
+            If node.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                 mReportOptions.cmboHorizontal.Items.Add(t)
                 mReportOptions.cmboVertical.Items.Add(t)
             End If
@@ -408,61 +408,61 @@ Public Class AnalyzeWizard
         Dim agents As AgentCollection
         Dim referenceGroup As ICategory
         Dim newReport As Report
-        Dim e As AnalyzeEngine
+        Dim engine As AnalyzeEngine
         Dim fixedStratifiers As SortedList
         Dim fixedCategoryCollections As SortedList
         Dim fixedCategorySet As FixedCategoryCollection
         Dim temporalStratifiers As SortedList
         Dim temporalCategories As SortedList
         Dim stratCategories As TemporalCategoryCollection
-        Dim reportName As ReportForm
+        Dim reportWindow As ReportForm
 
         ' A category is included when its tree node is not at ImageIndex 0. mGenderMap must hold a
         ' node for every study gender.
         genders = New GenderCollection
         For Each genderItem In mStudy.GenderCategories.Values
             gendernode = DirectCast(mGenderMap.Item(genderItem.Id), TreeNode)
-            If gendernode.ImageIndex <> 0 Then
+            If gendernode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                 genders.Add(genderItem.Id, genderItem)
             End If
         Next
         ' Only ImageIndex 2 or more on the group node makes the variable a stratifier of the
         ' report. Hashtable.Add throws on a repeated key, so no fixed or temporal stratifier may
         ' be named Gender, Race, Age, Calendar Period or Cause, or share a name with another.
-        If mGenderNode.ImageIndex >= 2 Then
+        If mGenderNode.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
             experiencedStratifiers.Add("Gender", "Gender")
         End If
 
         races = New RaceCollection
         For Each raceItem In mStudy.RaceCategories.Values
             racenode = DirectCast(mRaceMap.Item(raceItem.Id), TreeNode)
-            If racenode.ImageIndex <> 0 Then
+            If racenode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                 races.Add(raceItem.Id, raceItem)
             End If
         Next
-        If mRaceNode.ImageIndex >= 2 Then
+        If mRaceNode.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
             experiencedStratifiers.Add("Race", "Race")
         End If
 
         ages = New AgeCollection
         For Each ageItem In mStudy.AgeCategories.Values
             agenode = DirectCast(mAgeMap.Item(ageItem.Id), TreeNode)
-            If agenode.ImageIndex <> 0 Then
+            If agenode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                 ages.Add(ageItem.Id, ageItem)
             End If
         Next
-        If mAgeNode.ImageIndex >= 2 Then
+        If mAgeNode.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
             experiencedStratifiers.Add("Age", "Age")
         End If
 
         calendarPeriods = New CalendarPeriodCollection
         For Each periodItem In mStudy.CalendarPeriods.Values
             calendarPeriodNode = DirectCast(mCalPdMap.Item(periodItem.Id), TreeNode)
-            If calendarPeriodNode.ImageIndex <> 0 Then
+            If calendarPeriodNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                 calendarPeriods.Add(periodItem.Id, periodItem)
             End If
         Next
-        If mCalPdNode.ImageIndex >= 2 Then
+        If mCalPdNode.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
             experiencedStratifiers.Add("Calendar Period", "Calendar Period")
         End If
 
@@ -472,11 +472,11 @@ Public Class AnalyzeWizard
                 causeNode = DirectCast(mDiseaseMap.Item(causeItem.Id), TreeNode)
                 ' ImageIndex 1 leaves a cause out just as 0 does; only 2 and above includes it.
                 ' Person-years reports take no causes at all.
-                If causeNode.ImageIndex <> 0 And causeNode.ImageIndex <> 1 Then
+                If causeNode.ImageIndex <> CategorySelectionForm.CHECK_NONE And causeNode.ImageIndex <> CategorySelectionForm.CHECK_NO_PARENT Then
                     causes.Add(causeItem.Id, causeItem)
                 End If
             Next
-            If mDiseaseNode.ImageIndex >= 2 Then
+            If mDiseaseNode.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
                 experiencedStratifiers.Add("Cause", "Cause")
             End If
         End If
@@ -487,7 +487,7 @@ Public Class AnalyzeWizard
             If fixedStrat.Stratify Then
                 fixedMap = DirectCast(mFixedMap.Item(fixedStrat.Id), SortedList)
                 node = DirectCast(mFixedNodes.Item(fixedStrat.Name), TreeNode)
-                If node.ImageIndex <> 0 Then
+                If node.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                     categories = New FixedCategoryCollection
                     fixedCategories = New FixedCategoryCollection
                     fixedCategories.Load(mStudyConnection, fixedStrat.Id)
@@ -497,7 +497,7 @@ Public Class AnalyzeWizard
                         ' built the tree; an Id with no node gives IndexOf -1, and the indexer
                         ' throws.
                         fixedNode = node.Nodes(node.Nodes.IndexOf(DirectCast(fixedMap.Item(fixedItem.Id), TreeNode)))
-                        If fixedNode.ImageIndex <> 0 Then
+                        If fixedNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                             categories.Add(fixedItem.Id, fixedItem)
                         End If
                     Next
@@ -505,7 +505,7 @@ Public Class AnalyzeWizard
                     ' unique.
                     fixedStratifiers.Add(fixedStrat.Name, fixedStrat)
                     fixedCategoryCollections.Add(fixedStrat.Name, categories)
-                    If node.ImageIndex >= 2 Then
+                    If node.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
                         experiencedStratifiers.Add(fixedStrat.Name, fixedStrat.Name)
                     End If
                 End If
@@ -518,7 +518,7 @@ Public Class AnalyzeWizard
             If temporalStrat.Stratify Then
                 temporalMap = DirectCast(mTemporalMap.Item(temporalStrat.Id), SortedList)
                 node = DirectCast(mTemporalNodes.Item(temporalStrat.Name), TreeNode)
-                If node.ImageIndex <> 0 Then
+                If node.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                     tempCategories = New TemporalCategoryCollection
                     allTemporal = New TemporalCategoryCollection
                     allTemporal.Load(mStudyConnection, temporalStrat.Id)
@@ -526,13 +526,13 @@ Public Class AnalyzeWizard
                         ' As with fixed categories, every reloaded temporal category must already
                         ' have a node in temporalMap.
                         temporalNode = node.Nodes(node.Nodes.IndexOf(DirectCast(temporalMap.Item(tempCategory.Id), TreeNode)))
-                        If temporalNode.ImageIndex <> 0 Then
+                        If temporalNode.ImageIndex <> CategorySelectionForm.CHECK_NONE Then
                             tempCategories.Add(tempCategory.Id, tempCategory)
                         End If
                     Next
                     temporalStratifiers.Add(temporalStrat.Name, temporalStrat)
                     temporalCategories.Add(temporalStrat.Name, tempCategories)
-                    If node.ImageIndex >= 2 Then
+                    If node.ImageIndex >= CategorySelectionForm.CHECK_PARENT_AND_SOME_CHILDREN Then
                         experiencedStratifiers.Add(temporalStrat.Name, temporalStrat.Name)
                     End If
                 End If
@@ -737,7 +737,7 @@ Public Class AnalyzeWizard
         'Build a Life Table Engine object and return the Data Set to caller. 
         'First, build contents of first and second line of report headings.
 
-        e = New AnalyzeEngine(mStudyConnection, mStudy, genders, races, ages, calendarPeriods, causes, mDiseases, _
+        engine = New AnalyzeEngine(mStudyConnection, mStudy, genders, races, ages, calendarPeriods, causes, mDiseases, _
          fixedStratifiers, fixedCategoryCollections, _
          temporalStratifiers, temporalCategories, mReportOptions.cmboVertical.Text, firstLineText, _
          confidence_Interval, experiencedStratifiers)
@@ -813,14 +813,14 @@ Public Class AnalyzeWizard
                     ' The column width is part of the report file name, so "Medium" gives
                     ' "AnalyzeObservedExpectedGridMedium.rpt". Every width offered in
                     ' cmboColumnWidth needs a matching file.
-                    reportName = New ReportForm("AnalyzeObservedExpectedGrid" & newReport.ColumnWidth & ".rpt", mStudyConnection, mSystemConnection, _
-                       mStudy, e.ObservedExpectedDataSet(), _
+                    reportWindow = New ReportForm("AnalyzeObservedExpectedGrid" & newReport.ColumnWidth & ".rpt", mStudyConnection, mSystemConnection, _
+                       mStudy, engine.ObservedExpectedDataSet(), _
                        firstLineText, mReportOptions.cmboVertical.Text, firstLineSuffix, _
                        secondLineSuffix, ci, _
                        newReport.PageOrientation, ratioType, newReport.FontSize)
                 Else
-                    reportName = New ReportForm("AnalyzeObservedExpectedList.rpt", _
-                        mStudyConnection, mSystemConnection, mStudy, e.ObservedExpectedDataSet(), _
+                    reportWindow = New ReportForm("AnalyzeObservedExpectedList.rpt", _
+                        mStudyConnection, mSystemConnection, mStudy, engine.ObservedExpectedDataSet(), _
                         firstLineText, mReportOptions.cmboVertical.Text, firstLineSuffix, _
                         secondLineSuffix, ci, _
                         newReport.PageOrientation, ratioType, newReport.FontSize)
@@ -829,13 +829,13 @@ Public Class AnalyzeWizard
             ElseIf mReportStyle.rbDirectStandardization.Checked Then
 
                 If mReportStyle.rbGrid.Checked Then
-                    reportName = New ReportForm("AnalyzeSRRGrid" & newReport.ColumnWidth & ".rpt", _
-                        mStudyConnection, mSystemConnection, mStudy, e.SrrDataSet(referenceGroup), _
+                    reportWindow = New ReportForm("AnalyzeSRRGrid" & newReport.ColumnWidth & ".rpt", _
+                        mStudyConnection, mSystemConnection, mStudy, engine.SrrDataSet(referenceGroup), _
                         firstLineText, mReportOptions.cmboVertical.Text, firstLineSuffix, secondLineSuffix, _
                         ci, newReport.PageOrientation, "SRR", newReport.FontSize)
                 Else
-                    reportName = New ReportForm("AnalyzeSRRList.rpt", _
-                        mStudyConnection, mSystemConnection, mStudy, e.SrrDataSet(referenceGroup), _
+                    reportWindow = New ReportForm("AnalyzeSRRList.rpt", _
+                        mStudyConnection, mSystemConnection, mStudy, engine.SrrDataSet(referenceGroup), _
                         firstLineText, mReportOptions.cmboVertical.Text, firstLineSuffix, secondLineSuffix, _
                         ci, newReport.PageOrientation, "SRR", newReport.FontSize)
                 End If
@@ -843,22 +843,22 @@ Public Class AnalyzeWizard
             Else
 
                 If mReportStyle.rbGrid.Checked Then
-                    reportName = New ReportForm("AnalyzePersonYearsGrid" & newReport.ColumnWidth & ".rpt", _
-                       mStudyConnection, mSystemConnection, mStudy, e.PersonYearsDataSet(), _
+                    reportWindow = New ReportForm("AnalyzePersonYearsGrid" & newReport.ColumnWidth & ".rpt", _
+                       mStudyConnection, mSystemConnection, mStudy, engine.PersonYearsDataSet(), _
                        firstLineText, mReportOptions.cmboVertical.Text, firstLineSuffix, _
                       secondLineSuffix, _
                        ci, newReport.PageOrientation, "PY", newReport.FontSize)
                 Else
-                    reportName = New ReportForm("AnalyzePersonYearsList.rpt", _
-                       mStudyConnection, mSystemConnection, mStudy, e.PersonYearsDataSet(), _
+                    reportWindow = New ReportForm("AnalyzePersonYearsList.rpt", _
+                       mStudyConnection, mSystemConnection, mStudy, engine.PersonYearsDataSet(), _
                        firstLineText, mReportOptions.cmboVertical.Text, firstLineSuffix, _
                       secondLineSuffix, _
                        ci, newReport.PageOrientation, "PY", newReport.FontSize)
                 End If
             End If
 
-            reportName.Text = mReportName
-            reportName.Show()
+            reportWindow.Text = mReportName
+            reportWindow.Show()
         Catch ioex As System.InvalidOperationException
             MsgBox(ioex.Message)
             Return True
@@ -1010,14 +1010,14 @@ Public Class AnalyzeWizard
         ' One child node per category goes under the group node. mGenderMap finds a child by
         ' category Id, and Execute needs an entry for every study gender.
         mGenderNode = mCategorySelection.tvCategories.Nodes.Add("Gender")
-        mGenderNode.ImageIndex = 0
+        mGenderNode.ImageIndex = CategorySelectionForm.CHECK_NONE
 
         Dim nodeName As TreeNode
         Dim genderItem As Gender
         defDoesContainStratifier = 0
         For Each genderItem In mStudy.GenderCategories.Values
             nodeName = mGenderNode.Nodes.Add(genderItem.Description)
-            nodeName.ImageIndex = 0
+            nodeName.ImageIndex = CategorySelectionForm.CHECK_NONE
             mGenderMap.Add(genderItem.Id, nodeName)
             If reportDefinition.Genders.Contains(genderItem.Description) Then
                 mCategorySelection.ChangeNodeState(nodeName, True)
@@ -1035,13 +1035,13 @@ Public Class AnalyzeWizard
         'Set up Race category selection--use checkboxes
         mRaceMap = New SortedList
         mRaceNode = mCategorySelection.tvCategories.Nodes.Add("Race")
-        mRaceNode.ImageIndex = 0
+        mRaceNode.ImageIndex = CategorySelectionForm.CHECK_NONE
 
         Dim raceItem As Race
         defDoesContainStratifier = 0
         For Each raceItem In mStudy.RaceCategories.Values
             nodeName = mRaceNode.Nodes.Add(raceItem.Description)
-            nodeName.ImageIndex = 0
+            nodeName.ImageIndex = CategorySelectionForm.CHECK_NONE
             mRaceMap.Add(raceItem.Id, nodeName)
             If reportDefinition.Races.Contains(raceItem.Description) Then
                 mCategorySelection.ChangeNodeState(nodeName, True)
@@ -1060,13 +1060,13 @@ Public Class AnalyzeWizard
         'Set up Age category selection--use checkboxes
         mAgeMap = New SortedList
         mAgeNode = mCategorySelection.tvCategories.Nodes.Add("Age")
-        mAgeNode.ImageIndex = 0
+        mAgeNode.ImageIndex = CategorySelectionForm.CHECK_NONE
 
         Dim ageItem As Age
         defDoesContainStratifier = 0
         For Each ageItem In mStudy.AgeCategories.Values
             nodeName = mAgeNode.Nodes.Add(ageItem.Description)
-            nodeName.ImageIndex = 0
+            nodeName.ImageIndex = CategorySelectionForm.CHECK_NONE
             mAgeMap.Add(ageItem.Id, nodeName)
             ' "*" checks every age, so the matched count reaches the list size and ["*"] alone is
             ' never taken as incomplete.
@@ -1089,13 +1089,13 @@ Public Class AnalyzeWizard
         'Set up Calendar Period category selection--use checkboxes
         mCalPdMap = New SortedList
         mCalPdNode = mCategorySelection.tvCategories.Nodes.Add("Calendar Period")
-        mCalPdNode.ImageIndex = 0
+        mCalPdNode.ImageIndex = CategorySelectionForm.CHECK_NONE
 
         Dim periodItem As CalendarPeriod
         defDoesContainStratifier = 0
         For Each periodItem In mStudy.CalendarPeriods.Values
             nodeName = mCalPdNode.Nodes.Add(periodItem.Description)
-            nodeName.ImageIndex = 0
+            nodeName.ImageIndex = CategorySelectionForm.CHECK_NONE
             mCalPdMap.Add(periodItem.Id, nodeName)
 
             If reportDefinition.CalendarPeriods.Contains(periodItem.Description) Or _
@@ -1114,7 +1114,7 @@ Public Class AnalyzeWizard
 
         'Set up the Diseases
         mDiseaseNode = mCategorySelection.tvOutcomes.Nodes.Add("Causes")
-        mDiseaseNode.ImageIndex = 0
+        mDiseaseNode.ImageIndex = CategorySelectionForm.CHECK_NONE
         mDiseaseMap = New SortedList
         ' The root cause node is keyed 1, and causes with an Id above 1 hang under their ParentId.
         mDiseaseMap.Add(1, mDiseaseNode)
@@ -1143,7 +1143,7 @@ Public Class AnalyzeWizard
                 Dim parentGroup As TreeNode = DirectCast(mDiseaseMap.Item(disease.ParentId), TreeNode)
                 parentGroup.Nodes.Add(diseaseName)
 
-                diseaseName.ImageIndex = 0
+                diseaseName.ImageIndex = CategorySelectionForm.CHECK_NONE
                 mDiseaseMap.Add(disease.Id, diseaseName)
 
                 If reportDefinition.Diseases.Contains(disease.Description) Or _
@@ -1183,7 +1183,7 @@ Public Class AnalyzeWizard
                 'Set up group name 
                 Dim levelNodes As New SortedList
                 Dim levelOneName As TreeNode = mCategorySelection.tvCategories.Nodes.Add(fixedStrat.Name)
-                levelOneName.ImageIndex = 0
+                levelOneName.ImageIndex = CategorySelectionForm.CHECK_NONE
                 levelNodes.Add(0, levelOneName)
                 mFixedNodes.Add(fixedStrat.Name, levelOneName)
                 Dim categories As New FixedCategoryCollection
@@ -1193,7 +1193,7 @@ Public Class AnalyzeWizard
                 Dim fixedItem As FixedCategory
                 For Each fixedItem In categories.Values
                     Dim childName As TreeNode = levelOneName.Nodes.Add(fixedItem.Description)
-                    childName.ImageIndex = 0
+                    childName.ImageIndex = CategorySelectionForm.CHECK_NONE
                     levelNodes.Add(fixedItem.Id, childName)
 
                     If Not (exclusions Is Nothing) Then
@@ -1212,8 +1212,8 @@ Public Class AnalyzeWizard
                         ' A stored list with entries but no "" entry sets the group to ImageIndex
                         ' 1 instead of checking it. Execute then keeps its categories but does not
                         ' treat it as a stratifier of the report.
-                        levelOneName.ImageIndex = 1
-                        levelOneName.SelectedImageIndex = 1
+                        levelOneName.ImageIndex = CategorySelectionForm.CHECK_NO_PARENT
+                        levelOneName.SelectedImageIndex = CategorySelectionForm.CHECK_NO_PARENT
                         selectCount = selectCount + 1
                     End If
 
@@ -1257,7 +1257,7 @@ Public Class AnalyzeWizard
                 ' Set up group name 
                 Dim levelNodes As New SortedList
                 Dim levelOneName As TreeNode = mCategorySelection.tvCategories.Nodes.Add(temporalStrat.Name)
-                levelOneName.ImageIndex = 0
+                levelOneName.ImageIndex = CategorySelectionForm.CHECK_NONE
                 levelNodes.Add(0, levelOneName)
                 mTemporalNodes.Add(temporalStrat.Name, levelOneName)
                 Dim categories As New TemporalCategoryCollection
@@ -1267,7 +1267,7 @@ Public Class AnalyzeWizard
                 Dim temporalItem As TemporalCategory
                 For Each temporalItem In categories.Values
                     Dim childName As TreeNode = levelOneName.Nodes.Add(temporalItem.Description)
-                    childName.ImageIndex = 0
+                    childName.ImageIndex = CategorySelectionForm.CHECK_NONE
                     levelNodes.Add(temporalItem.Id, childName)
                     If Not (exclusions Is Nothing) Then
                         If exclusions.Contains(temporalItem.Description) Then
@@ -1282,8 +1282,8 @@ Public Class AnalyzeWizard
 
                     ' Check for the case were there is no exclusion
                     If exclusions.Count > 0 And Not exclusions.Contains("") Then
-                        levelOneName.ImageIndex = 1
-                        levelOneName.SelectedImageIndex = 1
+                        levelOneName.ImageIndex = CategorySelectionForm.CHECK_NO_PARENT
+                        levelOneName.SelectedImageIndex = CategorySelectionForm.CHECK_NO_PARENT
                         selectCount = selectCount + 1
                     End If
 

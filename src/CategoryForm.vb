@@ -95,13 +95,13 @@ Public Class CategoryForm
                     ' keeps a return visit from adding a second zero.
                     If val <> 0 Then
                         row = cTable.NewRow
-                        row.Item("Description") = CStr(0)
+                        row.Item("Description") = "0"
                         row.Item("Category") = 0.0
                         cTable.Rows.InsertAt(row, 0)
                     End If
                 Else
                     Dim row As DataRow = cTable.NewRow
-                    row.Item("Description") = CStr(0)
+                    row.Item("Description") = "0"
                     row.Item("Category") = 0.0
                     cTable.Rows.InsertAt(row, 0)
                 End If
@@ -209,10 +209,10 @@ Public Class CategoryForm
                 AddDateCategory(tb, "1990's", #1/1/1990#)
             Case "XL"
                 If oneZero Then
-                    AddWeightCategory(tb, "0 to < 10", CDbl("0"))
+                    AddWeightCategory(tb, "0 to < 10", 0.0)
                 Else
                     ' Without lagging the first weight bracket starts just above zero.
-                    AddWeightCategory(tb, "> 0 to < 10", CDbl("1E-5"))
+                    AddWeightCategory(tb, "> 0 to < 10", 1E-5)
                 End If
                 AddWeightCategory(tb, "10.0+", 10)
             Case Else

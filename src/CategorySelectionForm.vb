@@ -205,7 +205,7 @@ Public Class CategorySelectionForm
     ''' </summary>
     Friend Sub ChangeNodeState(ByVal node As TreeNode, ByVal suppressPrompt As Boolean)
         Dim aNode As TreeNode
-        Dim intResult As DialogResult
+        Dim choice As DialogResult
 
         ' From CHECK_NONE, a node with children becomes CHECK_NO_PARENT (all children checked, the
         ' node itself not), and a leaf becomes CHECK_FULL. Either way every descendant is checked
@@ -236,12 +236,12 @@ Public Class CategorySelectionForm
                     Me.UncheckSubtree(node.Nodes)
                 ElseIf node.ImageIndex = CHECK_NO_PARENT Then
 
-                    If Not suppressPrompt Then intResult = MessageBox.Show("You are about to include a major outcome in your report." & vbCrLf & vbCrLf & _
+                    If Not suppressPrompt Then choice = MessageBox.Show("You are about to include a major outcome in your report." & vbCrLf & vbCrLf & _
                         "Would you like to clear all of its minors so that only the major summary is reported?", "LTAS.NET", _
                         MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
                     'The child is partial and should be cleared
-                    If suppressPrompt = True OrElse intResult = DialogResult.No Then
+                    If suppressPrompt = True OrElse choice = DialogResult.No Then
                         'If No selection is passed, then the node gets checked automatically
                         node.ImageIndex = CHECK_FULL
                         node.SelectedImageIndex = CHECK_FULL
@@ -253,7 +253,7 @@ Public Class CategorySelectionForm
                                 Exit For
                             End If
                         Next aNode
-                    ElseIf intResult = DialogResult.Yes Then
+                    ElseIf choice = DialogResult.Yes Then
                         node.ImageIndex = CHECK_PARENT_AND_SOME_CHILDREN
                         node.SelectedImageIndex = CHECK_PARENT_AND_SOME_CHILDREN
                         Me.UncheckSubtree(node.Nodes)

@@ -42,11 +42,11 @@ Public Class ComparePCForm
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Dim x As String
+        Dim tableName As String
         ' Each checked table is compared on its own, because CompareTable catches its own errors
         ' and the loop goes on.
-        For Each x In lbTable.CheckedItems
-            CompareTable(x)
+        For Each tableName In lbTable.CheckedItems
+            CompareTable(tableName)
         Next
         MsgBox("Compare complete")
     End Sub

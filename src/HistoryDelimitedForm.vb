@@ -19,7 +19,7 @@ Public Class HistoryDelimitedForm
     Private Sub btnRedefineHD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRedefineHD.Click
         Dim oWizard As ImportWizard = CType(Me.Parent, ImportWizard)
         Dim column As ImportColumn = CType(cmboFieldsHD.SelectedItem, ImportColumn)
-        Dim duration As Integer, dt As DataTable
+        Dim columnNumber As Integer, dt As DataTable
 
         If (column IsNot Nothing) Then
             ' A stratified field with an empty column box may stay unmapped. The field's row in
@@ -46,14 +46,14 @@ Public Class HistoryDelimitedForm
 
             Try
                 ' CInt rounds text such as "2.6" to 3.
-                duration = CInt(txtColumnHD.Text)
+                columnNumber = CInt(txtColumnHD.Text)
             Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
                 MsgBox("Invalid column value.")
                 txtColumnHD.Focus()
                 Return
             End Try
 
-            ImportWizard.ProcessConditionalColumn(column.Name, column.Label, duration, 0, 0, True, column.Type, column.Stratify, oWizard.mHistoryColumns)
+            ImportWizard.ProcessConditionalColumn(column.Name, column.Label, columnNumber, 0, 0, True, column.Type, column.Stratify, oWizard.mHistoryColumns)
             oWizard.SetColumnMap(gridMapHD, oWizard.mHistoryColumns, oWizard.mFileFormat.txtHistoryFile.Text, Nothing)
         Else
             MsgBox("You must first select a field to map.")

@@ -124,23 +124,23 @@ Public Class ImportProgressForm
       Dim parts() As String = key.Split(":"c)
       ' Keys are colon-separated and the fourth field names the record type; a key with fewer than
       ' four fields throws here.
-      Dim adj As String = parts(3)
-      If adj = "History" Then
+      Dim recordType As String = parts(3)
+      If recordType = "History" Then
         totalHistories += ImpEngine.TotalStats(key)
-      ElseIf adj = "Outcome" Then
+      ElseIf recordType = "Outcome" Then
         totalOutcomes += ImpEngine.TotalStats(key)
-      ElseIf adj = "Person" Then
+      ElseIf recordType = "Person" Then
         totalPersons += ImpEngine.TotalStats(key)
       End If
     Next
     For Each key As String In ImpEngine.EliminationStats.Keys
       Dim parts() As String = key.Split(":"c)
-      Dim adj As String = parts(3)
-      If adj = "History" Then
+      Dim recordType As String = parts(3)
+      If recordType = "History" Then
         eliminatedHistories += ImpEngine.EliminationStats(key)
-      ElseIf adj = "Outcome" Then
+      ElseIf recordType = "Outcome" Then
         eliminatedOutcomes += ImpEngine.EliminationStats(key)
-      ElseIf adj = "Person" Then
+      ElseIf recordType = "Person" Then
         eliminatedPersons += ImpEngine.EliminationStats(key)
       End If
     Next

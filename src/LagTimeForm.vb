@@ -53,8 +53,8 @@ Public Class LagTimeForm
                 row = t.NewRow
                 ' With two stratifiers the label looks like "Dust (Peak,Cumulative)".
                 row.Item("Agent") = currentAgent.Name & " (" & strat & ")"
-                row.Item("Lag") = CType(currentAgent.LagValue, Object)
-                row.Item("Units") = CType(currentAgent.LagUnits, Object)
+                row.Item("Lag") = currentAgent.LagValue
+                row.Item("Units") = currentAgent.LagUnits
                 t.Rows.Add(row)
             End If
         Next
@@ -68,8 +68,8 @@ Public Class LagTimeForm
                 If CType(o, TemporalStratifier).StratifierType = "STAT" Then
                     row = t.NewRow
                     row.Item("Agent") = CType(o, TemporalStratifier).Name & " (inactive)"
-                    row.Item("Lag") = CType(parentWizard.mStratifyOptions.StatusLagTimeValue, Object)
-                    row.Item("Units") = CType(parentWizard.mStratifyOptions.StatusLagTimeUnits, Object)
+                    row.Item("Lag") = parentWizard.mStratifyOptions.StatusLagTimeValue
+                    row.Item("Units") = parentWizard.mStratifyOptions.StatusLagTimeUnits
                     t.Rows.Add(row)
                 End If
             End If

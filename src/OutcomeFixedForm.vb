@@ -63,7 +63,7 @@ Public Class OutcomeFixedForm
         ' Grid columns are 0-based and field Numbers 1-based, so the grid's column order must
         ' follow Number.
         iCol = Me.gridMapOF.CurrentCell.ColumnNumber + 1
-        Me.txtRawOF.Text = p.mRawOutcome(CType(Me.gridMapOF.CurrentCell.RowNumber + 1, Integer))
+        Me.txtRawOF.Text = p.mRawOutcome(Me.gridMapOF.CurrentCell.RowNumber + 1)
 
         Dim ic As Import.ImportColumn
         For Each ic In p.mOutcomeColumns.Values

@@ -7,11 +7,11 @@ Public Class PersonFixedForm
 
     Protected Overrides Function OnWizardBack() As String
 
-        Dim ParentForm As ImportWizard = CType(Parent, ImportWizard)
+        Dim parentWizard As ImportWizard = CType(Parent, ImportWizard)
 
         ' The recoding page is the Back target only when the chosen rate set uses proportions.
-        If CType(ParentForm.mProjectOptions.cmboRates.SelectedItem, Ltas.Objects.RateSet).Proportions Then
-            Return (CStr("PersonRecodingForm"))
+        If CType(parentWizard.mProjectOptions.cmboRates.SelectedItem, Ltas.Objects.RateSet).Proportions Then
+            Return "PersonRecodingForm"
         Else
             Return MyBase.OnWizardBack()
         End If
@@ -21,11 +21,11 @@ Public Class PersonFixedForm
     Protected Overrides Function OnWizardNext() As String
 
         'Validate the mapping for PERSON columns and continue
-        Dim ParentForm As ImportWizard = CType(Parent, ImportWizard)
+        Dim parentWizard As ImportWizard = CType(Parent, ImportWizard)
         ' Returning this page's own Name keeps the wizard here until the person columns pass
         ' validation.
-        If ParentForm.ValidateFixedColumns(ParentForm.mPersonColumns) Then
-            Return CStr("OutcomeIcdRevForm")
+        If parentWizard.ValidateFixedColumns(parentWizard.mPersonColumns) Then
+            Return "OutcomeIcdRevForm"
         End If
 
         Return Name
@@ -89,15 +89,15 @@ Public Class PersonFixedForm
 
     Private Sub gridMapPF_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles gridMapPF.CurrentCellChanged
 
-        Dim ParentForm As ImportWizard = CType(Parent, ImportWizard)
+        Dim parentWizard As ImportWizard = CType(Parent, ImportWizard)
         ' Grid columns are 0-based while ImportColumn.Number is 1-based. Grid column 0 matches
         ' field number 1.
         Dim columnNumber As Integer = gridMapPF.CurrentCell.ColumnNumber + 1
         ' Grid row 0 shows the raw record at index 1.
-        txtRawPF.Text = ParentForm.mRawPerson(gridMapPF.CurrentCell.RowNumber + 1)
+        txtRawPF.Text = parentWizard.mRawPerson(gridMapPF.CurrentCell.RowNumber + 1)
 
         Dim impCol As Import.ImportColumn
-        For Each impCol In ParentForm.mPersonColumns.Values
+        For Each impCol In parentWizard.mPersonColumns.Values
             If impCol.Number = columnNumber Then
                 'Highlight column in raw data
                 HighlightColumn(impCol)
@@ -114,8 +114,8 @@ Public Class PersonFixedForm
 
     Private Sub btnRedefinePF_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRedefinePF.Click
 
-        'Get ParentForm
-        Dim ParentForm As ImportWizard = CType(Parent, ImportWizard)
+        'Get the wizard
+        Dim parentWizard As ImportWizard = CType(Parent, ImportWizard)
 
         'Get Selected ImportColumn
         Dim col As Import.ImportColumn = cmboFieldsPF.SelectedItem
@@ -140,7 +140,7 @@ Public Class PersonFixedForm
                 Exit Sub
             End Try
 
-            ParentForm.ProcessConditionalColumn(col.Name, col.Label, 0, ColNum, ColWidth, True, col.Type, col.Stratify, ParentForm.mPersonColumns)
+            parentWizard.ProcessConditionalColumn(col.Name, col.Label, 0, ColNum, ColWidth, True, col.Type, col.Stratify, parentWizard.mPersonColumns)
 
             '----------------------------------
             '  Highlight the Column
@@ -148,7 +148,7 @@ Public Class PersonFixedForm
             HighlightColumn(col)
 
             'Display it
-            ParentForm.SetColumnMap(gridMapPF, ParentForm.mPersonColumns, ParentForm.mFileFormat.txtPersonFile.Text, Nothing)
+            parentWizard.SetColumnMap(gridMapPF, parentWizard.mPersonColumns, parentWizard.mFileFormat.txtPersonFile.Text, Nothing)
         Else
             MsgBox("You must first select a field to map.")
         End If

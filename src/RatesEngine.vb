@@ -385,9 +385,9 @@ Public Class RatesEngine
                     values(1) = values(1).Trim
                     ' A trailing dot is dropped after trimming, so "410." is stored as "410".
                     If values(1).EndsWith(".") Then
-                        com.Parameters("@Code").Value = CType(values(1), String).Substring(0, Len(values(1)) - 1)
+                        com.Parameters("@Code").Value = values(1).Substring(0, Len(values(1)) - 1)
                     Else
-                        com.Parameters("@Code").Value = CType(values(1), String)
+                        com.Parameters("@Code").Value = values(1)
                     End If
                     com.Parameters("@MinorCauseId").Value = CType(values(2), Integer)
 

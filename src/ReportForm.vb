@@ -41,7 +41,7 @@ Public Class ReportForm
     Me.New()
 
     Dim lPath As String
-    Dim lFile As String
+    Dim lFolder As String
     Dim lReportFile As String
     Dim lReport As ReportDocument
 
@@ -50,8 +50,8 @@ Public Class ReportForm
     ' Drops the last folder of the startup path, so reports are read from a Reports folder beside
     ' the program folder. For example, "X\bin" becomes "X\", then "X\Reports\" plus the report
     ' name.
-    lFile = lPath.Substring(0, lPath.LastIndexOf("\") + 1)
-    lReportFile = lFile & "Reports\" & report
+    lFolder = lPath.Substring(0, lPath.LastIndexOf("\") + 1)
+    lReportFile = lFolder & "Reports\" & report
 
     lReport = New ReportDocument
     lReport.Load(lReportFile)
@@ -73,14 +73,14 @@ Public Class ReportForm
     Me.New()
 
     Dim lPath As String
-    Dim lFile As String
+    Dim lFolder As String
     Dim lReportFile As String
     Dim lReport As ReportDocument
 
     lPath = System.Windows.Forms.Application.StartupPath
 
-    lFile = lPath.Substring(0, lPath.LastIndexOf("\") + 1)
-    lReportFile = lFile & "Reports\" & report
+    lFolder = lPath.Substring(0, lPath.LastIndexOf("\") + 1)
+    lReportFile = lFolder & "Reports\" & report
 
     lReport = New ReportDocument
     lReport.Load(lReportFile)
@@ -504,14 +504,14 @@ Public Class ReportForm
     Me.New()
 
     Dim lPath As String
-    Dim lFile As String
+    Dim lFolder As String
     Dim lReportFile As String
     Dim lReport As ReportDocument
 
     lPath = System.Windows.Forms.Application.StartupPath
 
-    lFile = lPath.Substring(0, lPath.LastIndexOf("\") + 1)
-    lReportFile = lFile & "Reports\" & report
+    lFolder = lPath.Substring(0, lPath.LastIndexOf("\") + 1)
+    lReportFile = lFolder & "Reports\" & report
 
     lReport = New ReportDocument
     lReport.Load(lReportFile)

@@ -4,7 +4,7 @@ Public Class StratifyFinalPageForm
     Protected Overrides Function OnWizardBack() As String
 
         ' DirectCast throws unless this page sits directly inside a StratifyWizard.
-        Dim pa As StratifyWizard = DirectCast(Me.Parent, StratifyWizard)
+        Dim parentWizard As StratifyWizard = DirectCast(Me.Parent, StratifyWizard)
 
         ' Enable Buttons
         Me.Wizard.SetWizardButtons(Utility.WizardButton.Back Or _
@@ -12,7 +12,7 @@ Public Class StratifyFinalPageForm
 
         ' With no categories chosen, return to StratifierForm instead of the default previous
         ' page.
-        If pa.mStratCat.Count = 0 Then
+        If parentWizard.mStratCat.Count = 0 Then
             Return "StratifierForm"
         Else
             Return MyBase.OnWizardBack()

@@ -254,8 +254,8 @@ Public Class StratifyWizard
                                     ' Now, find the agent's lag.
                                     For j = 0 To options.Agents.Count - 1
                                         If (options.Agents(j) = lagAgentName) Then
-                                            Dim lagTicks As Int64 = Convert.ToInt64(options.LagTimeValues(j))
-                                            If (lagTicks > 0) Then
+                                            Dim lagValue As Int64 = Convert.ToInt64(options.LagTimeValues(j))
+                                            If (lagValue > 0) Then
                                                 categoryList.Add("Lagged Time")
                                                 ' Use -1 as the placeholder value of the lagged category.
                                                 valueList.Add(-1D)
