@@ -59,7 +59,7 @@ Namespace Tests.Jobs
             wizard.m_nextButton.PerformClick()
             RunWizard &= " " & wizard.CurrentPage.Name
             For Each node As TreeNode In wizard.mCategorySelection.tvCategories.Nodes
-                Dim state As Integer = 0
+                Dim state As Integer = CategorySelectionForm.CHECK_NONE
                 For Each group As String In groups.Split("|"c)
                     If group.StartsWith(node.Text & "=") Then state = CInt(group.Substring(node.Text.Length + 1))
                 Next

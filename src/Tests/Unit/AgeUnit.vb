@@ -25,8 +25,8 @@ Namespace Tests.Unit
 		End Try
 		' Age categories come from the rate-set database named by the study, not from the study
 		' database.
-		Dim jdeConn As SqlConnection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
-		Dim cmd As SqlCommand = jdeConn.CreateCommand
+		Dim connection As SqlConnection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
+		Dim cmd As SqlCommand = connection.CreateCommand
 		' Sorting by EntryPointYears means the row loaded is the category with the lowest entry
 		' point.
 		cmd.CommandText = "SELECT AgeCatID, Description, EntryPointYears FROM AgeCategory ORDER BY EntryPointYears"
@@ -42,7 +42,7 @@ Namespace Tests.Unit
 			reader.Close()
 			' This test opened the rate-set connection, so it closes it here too, even when
 			' loading throws.
-			jdeConn.Close()
+			connection.Close()
 		End Try
 		Assert.AreNotEqual(0, age.Id, "Case 3 - data did not load into age")
 
@@ -108,9 +108,9 @@ Namespace Tests.Unit
 		Catch ex As ArgumentNullException
 			' ok
 		End Try
-		Dim jdeConn As SqlConnection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
-		age.LoadFirst(jdeConn)
-		jdeConn.Close()
+		Dim connection As SqlConnection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
+		age.LoadFirst(connection)
+		connection.Close()
 		' Relies on category 1 being the first one in the rate-set data.
 		Assert.AreEqual(age.Id, 1, "Case 2 - Id not first.")
 
@@ -125,8 +125,8 @@ Namespace Tests.Unit
 		Catch ex As ArgumentNullException
 			' ok
 		End Try
-		Dim jdeConn As SqlConnection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
-		Dim cmd As SqlCommand = jdeConn.CreateCommand
+		Dim connection As SqlConnection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
+		Dim cmd As SqlCommand = connection.CreateCommand
 		cmd.CommandText = "SELECT AgeCatID, Description, EntryPointYears FROM AgeCategory ORDER BY EntryPointYears"
 		cmd.CommandType = CommandType.Text
 		Dim reader As SqlDataReader = cmd.ExecuteReader
@@ -138,7 +138,7 @@ Namespace Tests.Unit
 
 		Finally
 			reader.Close()
-			jdeConn.Close()
+			connection.Close()
 		End Try
 		Assert.AreNotEqual(0, age.Id, "Case 2 - data did not load into age")
 
@@ -147,7 +147,7 @@ Namespace Tests.Unit
 	<Test()> Public Sub PrepareInsertCommand()
 		Dim age As New Age
 		Dim cmd As SqlCommand
-		Dim jdeConn As SqlConnection
+		Dim connection As SqlConnection
 
 		Try
 			Age.PrepareInsertCommand(Nothing)
@@ -156,9 +156,9 @@ Namespace Tests.Unit
 			' ok
 		End Try
 
-		jdeConn = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
-		cmd = Age.PrepareInsertCommand(jdeConn)
-		jdeConn.Close()
+		connection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
+		cmd = Age.PrepareInsertCommand(connection)
+		connection.Close()
 		Assert.IsNotNull(cmd, "Case 2 - command null.")
 
 	End Sub
@@ -181,7 +181,7 @@ Namespace Tests.Unit
 	<Test()> Public Sub Insert()
 		Dim age As New Age
 		Dim cmd As SqlCommand
-		Dim jdeConn As SqlConnection
+		Dim connection As SqlConnection
 
 		'save the test object
 		age.Id = 99
@@ -197,19 +197,19 @@ Namespace Tests.Unit
 		Catch ex As ArgumentNullException
 			' ok
 		End Try
-		jdeConn = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
-		cmd = Age.PrepareInsertCommand(jdeConn)
+		connection = Database.DatabaseEngine.OpenRateSetConnection(mStudy.RateSet.DatabaseName)
+		cmd = Age.PrepareInsertCommand(connection)
 		age.Insert(cmd)
 
 		' A fresh Age makes sure the checked values come from the database, not from the inserted
 		' instance.
 		age = New Age
-		age.LoadFirst(jdeConn)
+		age.LoadFirst(connection)
 
 		' Cleanup runs on the same connection, before it is closed and before the assertions.
-		cmd = New SqlCommand("Delete from AgeCategory where AgeCatId = 99", jdeConn)
+		cmd = New SqlCommand("Delete from AgeCategory where AgeCatId = 99", connection)
 		cmd.ExecuteNonQuery()
-		jdeConn.Close()
+		connection.Close()
 
 		Assert.AreEqual(99, age.Id, "Case 2 - Id not saved")
 		Assert.AreEqual("Test", age.Description, "Case 2 - Description not saved")

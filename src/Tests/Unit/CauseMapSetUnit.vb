@@ -218,8 +218,8 @@ Namespace Tests.Unit
             ' Cleanup runs before the asserts so a failing assert still leaves no test rows
             ' behind. It deletes every name starting with UnitTest, so names used in these tests
             ' must keep that prefix.
-            Dim cause As SqlCommand = New SqlCommand("Delete from CauseMapSet where Name like 'UnitTest%'", mSystemConnection)
-            cause.ExecuteNonQuery()
+            Dim deleteCommand As SqlCommand = New SqlCommand("Delete from CauseMapSet where Name like 'UnitTest%'", mSystemConnection)
+            deleteCommand.ExecuteNonQuery()
             Assert.AreEqual("UnitTestSet", causeMapSet.Name, "Case 2 - Name not saved")
             Assert.AreEqual("Test Set", causeMapSet.Description, "Case 2 - Description not saved")
         End Sub
@@ -242,8 +242,8 @@ Namespace Tests.Unit
             causeMapSet = New CauseMapSet()
             ' Reloading by name shows whether the second description reached the database.
             causeMapSet.Load(mSystemConnection, "UnitTestName")
-            Dim cause As SqlCommand = New SqlCommand("Delete from CauseMapSet where Name like 'UnitTest%'", mSystemConnection)
-            cause.ExecuteNonQuery()
+            Dim deleteCommand As SqlCommand = New SqlCommand("Delete from CauseMapSet where Name like 'UnitTest%'", mSystemConnection)
+            deleteCommand.ExecuteNonQuery()
             Assert.AreEqual("Test Description 2", causeMapSet.Description, "Case 2 - Description not saved")
         End Sub
 

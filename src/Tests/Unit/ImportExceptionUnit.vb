@@ -35,7 +35,7 @@ Namespace Tests.Unit
                 ' the Catch below lets it through and the test fails when no exception is thrown.
                 Assert.Fail("Case 2 - expected ArgumentNullException")
 
-            Catch overflowException As ArgumentNullException
+            Catch ex As ArgumentNullException
                 ' Expected
             End Try
 
@@ -44,21 +44,21 @@ Namespace Tests.Unit
             myCommand.CommandText = "SELECT PersonID,InFile,Gender,Race,VitalStatus,Message,Fields,Line,BadData,[Action] FROM Exceptions ORDER BY ExceptionID"
             myCommand.CommandType = CommandType.Text
 
-            Dim mySchoolReader As SqlDataReader = myCommand.ExecuteReader()
+            Dim myReader As SqlDataReader = myCommand.ExecuteReader()
 
             Try
 
                 ' If the table has no rows, Read returns False and the instance from Case 1 is
                 ' kept. Its Person default of String.Empty is still not Nothing, so the Case 3
                 ' check passes either way.
-                If mySchoolReader.Read Then
-                    myException = New Objects.ImportException(mySchoolReader)
+                If myReader.Read Then
+                    myException = New Objects.ImportException(myReader)
                 End If
 
             Finally
                 ' Closing in Finally frees the shared connection. Without multiple active result
                 ' sets, a reader left open would make the next command on mStudyConnection fail.
-                mySchoolReader.Close()
+                myReader.Close()
             End Try
 
             Assert.IsNotNull(myException.Person, "Case 3 - data did not load into importException")
@@ -352,7 +352,7 @@ Namespace Tests.Unit
                 ' throw.
                 Assert.Fail("Case 1 - expected ArgumentNullException")
 
-            Catch overflowException As ArgumentNullException
+            Catch ex As ArgumentNullException
                 ' Expected
             End Try
 
@@ -360,16 +360,16 @@ Namespace Tests.Unit
             myCommand.CommandText = "SELECT PersonID,InFile,Gender,Race,VitalStatus,Message,Fields,Line,BadData,[Action] FROM Exceptions ORDER BY ExceptionID"
             myCommand.CommandType = CommandType.Text
 
-            Dim mySchoolReader As SqlDataReader = myCommand.ExecuteReader()
+            Dim myReader As SqlDataReader = myCommand.ExecuteReader()
 
             Try
 
-                If mySchoolReader.Read Then
-                    myException.Load(mySchoolReader)
+                If myReader.Read Then
+                    myException.Load(myReader)
                 End If
 
             Finally
-                mySchoolReader.Close()
+                myReader.Close()
             End Try
 
             Assert.IsNotNull(myException.Person, "Case 2 - data did not load into importException")

@@ -19,18 +19,18 @@ Public Class PersonUnit
     <Test()> _
     Public Sub PersonConstruction()
         Dim lCommand As SqlCommand
-        Dim lExemption As Person
+        Dim lPerson As Person
         Dim lReader As SqlDataReader
         
         'Case 1 - Test no-argument constructor.
-        lExemption = New Person
-        Assert.IsNotNull(lExemption, "Case 1 - null person returned.")
+        lPerson = New Person
+        Assert.IsNotNull(lPerson, "Case 1 - null person returned.")
         
         'Case 2 - Test constructor with null reader.
         Try
             ' The CType gives Nothing a type, so the SqlDataReader overload is chosen over any
             ' other constructor overload.
-            lExemption = New Person(CType(Nothing, SqlDataReader))
+            lPerson = New Person(CType(Nothing, SqlDataReader))
             Assert.Fail("Case 2 - expected ArgumentNullException")
         Catch lError As ArgumentNullException 'expected
         End Try
@@ -40,19 +40,19 @@ Public Class PersonUnit
         lCommand.CommandText = _
             "SELECT PersonID, Name, GenCatID, RaceCatID, DOB, PYBeg, DLO, Deceased, GroupID, RejectReason FROM Person ORDER BY PersonID"
         lCommand.CommandType = CommandType.Text
-        ' Needs at least one Person row. With an empty table lExemption is still the Case 1 object
+        ' Needs at least one Person row. With an empty table lPerson is still the Case 1 object
         ' when the assertion runs.
         lReader = lCommand.ExecuteReader
         Try
             If lReader.Read Then
-                lExemption = New Person(lReader)
+                lPerson = New Person(lReader)
             End If
         Finally
             ' Closed in Finally because a SqlConnection without MARS allows only one open reader.
             ' A reader left open would break every later command on the shared study connection.
             lReader.Close()
         End Try
-        Assert.IsNotNull(lExemption.Id, "Case 3 - data did not load into person")
+        Assert.IsNotNull(lPerson.Id, "Case 3 - data did not load into person")
     End Sub
 
     <Test()> _
@@ -505,12 +505,12 @@ Public Class PersonUnit
         'NOTE: ExportXml() is actually tested during the MigratorUnit tests,
         'so the test here just does basic checking.
 
-        Dim lException As Person
+        Dim lPerson As Person
         Dim lResult As String
 
-        lException = New Person()
+        lPerson = New Person()
         ' Even a freshly constructed Person with default values must export to a non-empty string.
-        lResult = lException.ExportXml()
+        lResult = lPerson.ExportXml()
         Assert.IsNotNull(lResult, "Case 1 - null result.")
         Assert.AreNotEqual(0, lResult.Length, "Case 1 - empty result.")
     End Sub

@@ -34,8 +34,8 @@ Public Class TemporalStratifierCollectionUnit
         stratifiers.Load( mStudyConnection )
 
         ' The expected id of 2 for "Smoking" depends on the rows built by UnitTestFixture.Setup.
-        Dim agentId As Integer = stratifiers.Lookup( "Smoking" )
-        Assert.AreEqual( 2, agentId, "Case 1 - Lookup result mismatch" )
+        Dim stratifierId As Integer = stratifiers.Lookup( "Smoking" )
+        Assert.AreEqual( 2, stratifierId, "Case 1 - Lookup result mismatch" )
     End Sub
 End Class
 End Namespace

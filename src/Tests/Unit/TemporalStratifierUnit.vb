@@ -193,7 +193,6 @@ Public Class TemporalStratifierUnit
 
     <Test()> _
     Public Sub PrepareInsertCommand()
-        Dim agent As New TemporalStratifier()
         Try
             TemporalStratifier.PrepareInsertCommand( Nothing )
             Assert.Fail( "Case 1 - ArgumentNullException expected." )
@@ -251,7 +250,6 @@ Public Class TemporalStratifierUnit
 
     <Test()> _
     Public Sub PrepareUpdateCommand()
-        Dim agent As New TemporalStratifier()
         Try
             TemporalStratifier.PrepareUpdateCommand( Nothing )
             Assert.Fail( "Case 1 - ArgumentNullException expected." )
