@@ -112,21 +112,27 @@ Namespace Import
 
                     transaction.Commit()
 
-                Catch ex As SqlException
+                Catch ex As Exception
                     Dim validationFailure As FailedValidation = New FailedValidation
                     ' 2627 is the SQL Server error for a primary or unique key violation. It is
                     ' treated as a duplicate person ID: the person is rejected and the import goes
-                    ' on. Any other SQL error ends the import.
-                    If ex.Number = 2627 Then
+                    ' on. Any other error ends the import.
+                    If TypeOf ex Is SqlException AndAlso DirectCast(ex, SqlException).Number = 2627 Then
                         validationFailure.BadData = queuedPerson.Id ' primary key violation
                         validationFailure.Fields = "Person ID"
                         validationFailure.Action = ValidationAction.Rejection
                         validationFailure.Message = "ID not unique"
-                    Else
+                    ElseIf TypeOf ex Is SqlException Then
                         validationFailure.BadData = "?"
                         validationFailure.Fields = "?"
                         validationFailure.Action = ValidationAction.Termination
-                        validationFailure.Message = "SQL Error # " & ex.Number
+                        validationFailure.Message = "SQL Error # " & DirectCast(ex, SqlException).Number
+                    Else
+                        validationFailure.BadData = queuedPerson.Id
+                        validationFailure.Fields = "?"
+                        validationFailure.Action = ValidationAction.Termination
+                        validationFailure.Message = ex.Message
+                        Console.Out.WriteLine(ex.Message)
                     End If
                     ' The exception row is written after the rollback, outside any transaction.
                     ' Failures here are swallowed so that the termination or elimination below
@@ -146,22 +152,6 @@ Namespace Import
                     Else
                         UpdateEliminationStats("Person")
                     End If
-                Catch ex As Exception
-                    Dim otherFailure As FailedValidation = New FailedValidation
-                    otherFailure.BadData = queuedPerson.Id
-                    otherFailure.Fields = "?"
-                    otherFailure.Action = ValidationAction.Termination
-                    otherFailure.Message = ex.Message
-                    Try
-                        transaction.Rollback()
-                        GenerateException(queuedPerson.Id, "Person", otherFailure, studyConnection, Nothing, 0)
-                    Catch ex2 As Exception
-
-                    End Try
-                    Console.Out.WriteLine(ex.Message)
-                    studyConnection.Close()
-                    mCancel = True
-                    Return
                 End Try
 
             End While
