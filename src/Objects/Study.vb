@@ -255,12 +255,7 @@ Public Class Study
       End If
       ' These objects are always created, so callers get empty collections rather than Nothing
       ' when there is no rate set.
-      mFirstRateAge = New Age
-      mFirstRatePeriod = New CalendarPeriod
-      mAgeCategories = New AgeCollection
-      mGenderCategories = New GenderCollection
-      mRaceCategories = New RaceCollection
-      mCalendarPeriods = New CalendarPeriodCollection
+      ClearRateSetCategories()
       If Not (mRateSet Is Nothing) Then
         Try
           RateSetConnection = Ltas.Database.DatabaseEngine.OpenRateSetConnection(mRateSet.DatabaseName)
@@ -289,12 +284,7 @@ Public Class Study
           mRateSet = Nothing
           mImportOptions.Completed = False
           mStratifyOptions.Completed = False
-          mFirstRateAge = New Age
-          mFirstRatePeriod = New CalendarPeriod
-          mAgeCategories = New AgeCollection
-          mGenderCategories = New GenderCollection
-          mRaceCategories = New RaceCollection
-          mCalendarPeriods = New CalendarPeriodCollection
+          ClearRateSetCategories()
         End Try
       End If
     Finally
@@ -305,6 +295,18 @@ Public Class Study
         RateSetConnection.Close()
       End If
     End Try
+  End Sub
+
+  ''' <summary>
+  ''' The rate-set categories, emptied: a new Age, CalendarPeriod and empty collections.
+  ''' </summary>
+  Private Sub ClearRateSetCategories()
+    mFirstRateAge = New Age
+    mFirstRatePeriod = New CalendarPeriod
+    mAgeCategories = New AgeCollection
+    mGenderCategories = New GenderCollection
+    mRaceCategories = New RaceCollection
+    mCalendarPeriods = New CalendarPeriodCollection
   End Sub
 
   Public Overrides Function ToString() As String
