@@ -204,6 +204,7 @@ Public Class MainForm
                                 If Not conn Is Nothing Then
                                     conn.Close()
                                 End If
+                                Throw
                             End Try
 
                         End If
@@ -297,7 +298,7 @@ Public Class MainForm
 
         Me.IsMdiContainer = True
         mRateSets = New Objects.RateSetCollection
-        mRateSets.Load(mSystemConnection)
+        If Not mNewFailed Then mRateSets.Load(mSystemConnection)
         mReserved = New Hashtable
         mReserved.Add("master", "master")
         mReserved.Add("model", "model")
@@ -317,7 +318,7 @@ Public Class MainForm
     Public Sub New(ByVal databaseFile As String)
         Me.New()
 
-        OpenStudy(databaseFile)
+        If Not mNewFailed Then OpenStudy(databaseFile)
     End Sub
 
 #End Region
@@ -328,6 +329,7 @@ Public Class MainForm
         ' This is set when the constructor could not open the system connection.
         If mNewFailed Then
             miFile_Exit_Click(Nothing, Nothing)
+            Return
         End If
         Try
             Dim options As Objects.SystemOptions
@@ -530,9 +532,11 @@ Public Class MainForm
             If mRateSets.Contains(databaseName.ToLower()) Then
                 MessageBox.Show("A rate set with the same database name exists. Please choose another name.", _
                    "LTAS.NET", MessageBoxButtons.OK)
+                Return
             ElseIf mReserved.Contains(databaseName.ToLower()) Then
                 MessageBox.Show("The database name is reserved and can not be used. Please choose another name.", _
                    "LTAS.NET", MessageBoxButtons.OK)
+                Return
             End If
             mStudyConnection = DatabaseEngine.OpenStudyDatabase(databaseFile)
             Dim displayPath As String = databaseFile

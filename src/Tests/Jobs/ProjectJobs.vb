@@ -242,6 +242,23 @@ Namespace Tests.Jobs
         End Sub
 
         ''' <summary>
+        ''' A project file named as a rate set's database is warned of and not opened.
+        ''' </summary>
+        <Test()> Public Sub ProjectNamedAsRateSetIsNotOpened()
+            Dim file As String = ProjectPath("LTAS_Test")
+            IO.File.Copy(mFile, file)
+            Dim form As MainForm = Nothing
+            Try
+                Assert.AreEqual("A rate set with the same database name exists. Please choose another name.|", _
+                    RatesJobs.Messages(Sub() form = New MainForm(file)))
+                Assert.IsNull(form.Study)
+            Finally
+                form.Dispose()
+                IO.File.Delete(file)
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Stratify > Export > Cohort: the minors the user checks come back as a comma list.
         ''' </summary>
         <Test()> Public Sub MinorSelectionGivesCheckedMinors()
