@@ -45,9 +45,7 @@ Namespace Tests.Functional
       lAgent.StratifyTsfe = False
       lAgent.StratifyStatus = True
       mStudy.ImportOptions.Update(mStudyConnection)
-      ' This second pass reuses suffix "1". It overwrites the actual H1 and HS1 files and is
-      ' compared against the same expected set as the pass with StratifyTsfe.
-      Me.IF010process("1")
+      Me.IF010process("3")
 
       lAgent.StratifyTsfe = False
       lAgent.StratifyStatus = False
