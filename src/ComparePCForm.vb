@@ -63,9 +63,10 @@ Public Class ComparePCForm
             If table = "Observed Deaths" Then
                 reader1 = OpenObservedDeaths(txtDatabaseDir.Text)
                 ' Columns must follow ReadObservedDeaths order, since values are matched by index.
+                ' A person's rows are ordered by the file's own fields, so several outcomes pair up.
                 ' The Convert(int) calls exist because Int16 file values are checked with
                 ' GetInt32.
-                command2.CommandText = "SELECT Convert(int,P.GenCatId), Convert(int,P.RaceCatId), C.AgeCatId, C.CalPdId,  SUM(CASE TC.StratifierId WHEN 1 THEN TC.CategoryId ELSE 0 END) AS Exposure,  SUM(CASE TC.StratifierId WHEN 2 THEN TC.CategoryId ELSE 0 END) AS TSFE, P.PersonId, P.Name FROM Outcome O LEFT OUTER JOIN Person P ON O.PersonId = P.PersonId  INNER JOIN HistoryCell C ON O.CellId = C.CellId AND O.PersonId = C.PersonId  LEFT OUTER JOIN TemporalGroup G ON C.GroupId = G.GroupId  LEFT OUTER JOIN TemporalCategory TC ON G.CategoryId = TC.CategoryId AND G.StratifierId = TC.StratifierId  WHERE (O.CellId Is Not NULL) GROUP BY P.GenCatId, P.RaceCatId, C.AgeCatId, C.CalPdId, C.GroupId, P.PersonId, P.Name, O.MinorCauseId ORDER BY P.PersonId"
+                command2.CommandText = "SELECT Convert(int,P.GenCatId), Convert(int,P.RaceCatId), C.AgeCatId, C.CalPdId,  SUM(CASE TC.StratifierId WHEN 1 THEN TC.CategoryId ELSE 0 END) AS Exposure,  SUM(CASE TC.StratifierId WHEN 2 THEN TC.CategoryId ELSE 0 END) AS TSFE, P.PersonId, P.Name FROM Outcome O LEFT OUTER JOIN Person P ON O.PersonId = P.PersonId  INNER JOIN HistoryCell C ON O.CellId = C.CellId AND O.PersonId = C.PersonId  LEFT OUTER JOIN TemporalGroup G ON C.GroupId = G.GroupId  LEFT OUTER JOIN TemporalCategory TC ON G.CategoryId = TC.CategoryId AND G.StratifierId = TC.StratifierId  WHERE (O.CellId Is Not NULL) GROUP BY P.GenCatId, P.RaceCatId, C.AgeCatId, C.CalPdId, C.GroupId, P.PersonId, P.Name, O.MinorCauseId ORDER BY P.PersonId, C.AgeCatId, C.CalPdId, Exposure, TSFE"
                 CompareTables(table, reader1, command2)
             ElseIf table = "Person Years" Then
                 reader1 = OpenPersonYears(txtDatabaseDir.Text)
