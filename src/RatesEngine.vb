@@ -146,6 +146,9 @@ Public Class RatesEngine
                     rateConn.Close()
                 End If
                 If Not newRateSet Is Nothing AndAlso rateDatabaseStarted Then
+                    Dim deleteCommand As New SqlCommand("DELETE FROM RateSet WHERE DatabaseName = @DatabaseName", conn)
+                    deleteCommand.Parameters.Add("@DatabaseName", SqlDbType.VarChar, 255).Value = newRateSet.DatabaseName
+                    deleteCommand.ExecuteNonQuery()
                     DatabaseEngine.DeleteDatabase(newRateSet.DatabaseName)
                 End If
             Catch
@@ -273,7 +276,7 @@ Public Class RatesEngine
             currCause = currCause + 1
             RaiseEvent OnProgress("Importing Rate Data ...", currCause)
             ' Checked once per line. The exception propagates to ImportRateSet, which drops the
-            ' rate database.
+            ' rate database and its rate set record.
             If mCancel Then
                 Throw New ApplicationException("Import Canceled")
             End If

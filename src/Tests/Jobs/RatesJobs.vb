@@ -112,11 +112,16 @@ Namespace Tests.Jobs
 
         ''' <summary>
         ''' The file naming an undefined cause map is refused: its broken rule is shown and no set is
-        ''' stored.
+        ''' stored. Naming the test map but holding a rate that is no number, it fails on that line,
+        ''' and neither its database nor its record stays.
         ''' </summary>
         <Test()> Public Sub ImportRateSetBrokenFile()
             Assert.AreEqual("Cause map set NoSuchMap has not yet been defined.|", _
                 Messages(Sub() Call New RatesEngine().ImportRateSet(DataPath("TestRateSetBroken.xml"), mSystemConnection, False)))
+            Dim badRate As String = Path.GetTempFileName()
+            File.WriteAllText(badRate, File.ReadAllText(DataPath("TestRateSetBroken.xml")).Replace("NoSuchMap", "TestMap").Replace("1,1,1,1,3,0.0002", "1,1,1,1,3,x"))
+            Assert.Throws(Of FormatException)(Sub() Call New RatesEngine().ImportRateSet(badRate, mSystemConnection, False))
+            File.Delete(badRate)
             Dim rates As New RateSetCollection()
             rates.Load(mSystemConnection)
             Assert.IsFalse(rates.ContainsKey("ltas_testbroken"))
