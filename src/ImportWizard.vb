@@ -398,7 +398,12 @@ Public Class ImportWizard
         End If
         SetGenders(CType(mPersonRecoding.gridGenders.DataSource, DataView).Table)
         SetRaces(CType(mPersonRecoding.gridRaces.DataSource, DataView).Table)
-		' Written back by the same index lookup as when the values were loaded.
+		' Written back by the same index lookup as when the values were loaded. Empty lists first
+		' get the two entries that the defaults hold.
+		If options.VitalStatusMappings.Count = 0 Then
+			options.VitalStatus = New ArrayList(New String() {"alive", "deceased"})
+			options.VitalStatusMappings = New ArrayList(New String() {"", ""})
+		End If
 		options.VitalStatusMappings(options.VitalStatus.IndexOf("alive")) = mPersonRecoding.txtAliveCode.Text
 		options.VitalStatusMappings(options.VitalStatus.IndexOf("deceased")) = mPersonRecoding.txtDeceasedCode.Text
 		If mTimeAtRisk.cbFirstExpDate.Checked Then

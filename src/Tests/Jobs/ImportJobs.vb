@@ -20,7 +20,8 @@ Namespace Tests.Jobs
 
         ''' <summary>
         ''' Import Wizard with the current options: fixed pages forward and back, then the delimited
-        ''' files through the delimited pages, and Finish imports them as the progress form does.
+        ''' files through the delimited pages, and Finish imports them as the progress form does,
+        ''' keeping the page's vital status codes where the study's lists were empty.
         ''' </summary>
         <Test()> Public Sub WizardPagesAndFinish()
             Dim main As New MainForm
@@ -53,8 +54,11 @@ Namespace Tests.Jobs
                     wizard.m_nextButton.PerformClick()
                 Next
                 Assert.IsTrue(wizard.m_finishButton.Visible)
+                mStudy.ImportOptions.VitalStatus.Clear()
+                mStudy.ImportOptions.VitalStatusMappings.Clear()
                 wizard.m_finishButton.PerformClick()
                 Assert.IsTrue(main.Study.ImportOptions.Completed)
+                Assert.AreEqual("A D", String.Join(" ", mStudy.ImportOptions.VitalStatusMappings.ToArray()))
                 Assert.AreEqual("Delimited Comma", mStudy.ImportOptions.FileFormat & " " & mStudy.ImportOptions.Delimiter)
                 AssertImported()
             Finally
