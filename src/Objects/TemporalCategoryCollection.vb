@@ -1,6 +1,7 @@
 Namespace Objects
   ''' <summary>
-  ''' Categories are keyed by Id, so the list is ordered by Id, and a duplicate Id throws on Add.
+  ''' One stratifier's categories are keyed by Id, so the list is ordered by Id, and a duplicate Id
+  ''' throws on Add. Ids repeat across stratifiers, so the load of all of them keys by read order.
   ''' </summary>
   Public Class TemporalCategoryCollection
     Inherits SortedList
@@ -18,7 +19,7 @@ Namespace Objects
       Try
         While reader.Read
           Dim category As New TemporalCategory(reader)
-          Me.Add(category.Id, category)
+          Me.Add(Me.Count, category)
         End While
       Finally
         reader.Close()
