@@ -952,9 +952,8 @@ Public Class AnalyzeWizard
             For Each c As ICategory In categories.Values
                 mReportOptions.cmboReferenceGroup.Items.Add(c)
             Next
-            ' Index 0 needs at least one category; an empty collection makes this assignment
-            ' throw.
-            mReportOptions.cmboReferenceGroup.SelectedIndex = 0
+            ' Index 0 needs at least one category; an empty collection selects none.
+            If categories.Count > 0 Then mReportOptions.cmboReferenceGroup.SelectedIndex = 0
         End If
 
         If Not (selectedReference Is Nothing) Then
@@ -990,9 +989,9 @@ Public Class AnalyzeWizard
         Try
             reportDefinition = Report.Load(mStudyConnection, mReportName)
         Catch sqlex As SqlException
-            ' A database error counts as an incomplete definition and returns before any tree node
-            ' is built. LoadHorizontalVertical and Execute both need the nodes built below.
-            Return True
+            ' A database error counts as an incomplete definition. The blank definition still
+            ' builds the tree nodes below, which LoadHorizontalVertical and Execute need.
+            dataOK = True
         End Try
 
         ' A blank width falls back to Medium, which also names the grid report file.
